@@ -1,0 +1,7 @@
+Imports zenviTor
+
+''' <summary>
+''' Has no members.
+''' </summary>
+Public Class PASnsCommonAccess
+End Class

@@ -1,0 +1,260 @@
+Imports zenviTor
+Imports System.Text
+
+Public Class RebuildIndex : Inherits PAAction
+
+    Public Shared Function getActionId() As String
+        Return GetType(RebuildIndex).FullName
+    End Function
+
+    Public Overrides Function MustSettings() As Boolean
+        Return True
+    End Function
+
+    Public Overrides Function getActionDesc() As String
+        Return "プレビュー再構成"
+    End Function
+
+    Public Overrides Sub executeMain(ByRef form As PAForm)
+
+        Dim ms As New NSMap
+        ms.Put("ellenixSL.NSRicheMessageBox.title", "選んでください。")
+        ms.Put("doDiary", True)
+        ms.Put("doCommu", True)
+        ms.Put("doMsg", True)
+        ms.Put("doMember", True)
+        ms.Put("doAlbum", True)
+        ms.Put("doDLLocalFile", True)
+        Dim r As New NSRichMessageBox(ms)
+        Dim m As NSMap = r.GetResult()
+
+        m = New NSMap()
+        m.Put("doDiary", True)
+        m.Put("doCommu", True)
+        m.Put("doMsg", True)
+        m.Put("doMember", True)
+        m.Put("doAlbum", True)
+        m.Put("doDLLocalFile", True)
+
+        PALocalFileManager.PrepareRebuild()
+
+        If m.GetBoolean("doDiary") Then
+            Dim rd As New RebuildDiary()
+            rd.executeMain(form)
+        End If
+        If m.GetBoolean("doCommu") Then
+            Dim rd As New RebuildCommu()
+            rd.executeMain(form)
+        End If
+        If m.GetBoolean("doMsg") Then
+            Dim rd As New RebuildMsg()
+            rd.executeMain(form)
+        End If
+        If m.GetBoolean("doMember") Then
+            Dim rd As New RebuildMember()
+            rd.executeMain(form)
+        End If
+        If m.GetBoolean("doAlbum") Then
+            Dim rd As New RebuildAlbum()
+            rd.executeMain(form)
+        End If
+
+        RebuildIndexInit(form)
+
+        Dim html As String = PATplManager.GetTpl("tpl_index.txt")
+        html = html.Replace("{[SNS名]}", PACfg.SnsName())
+        html = html.Replace("{[CSS_NAME]}", PACfg.CssName())
+
+        html = FullupFileList(html, PACfg.PathDiaryWork(), "diary_work", "FILE_LIST_DIARY", "日記", form)
+        html = FullupFileList(html, PACfg.PathCommuWork(), "commu_work", "FILE_LIST_COMMU", "コミュニティ", form)
+        html = FullupFileList(html, PACfg.PathMsgWork(), "msg_work", "FILE_LIST_MSG", "メッセージ", form)
+        html = FullupFileList(html, PACfg.PathAlbumWork(), "album_work", "FILE_LIST_ALBUM", "アルバム", form)
+        html = FullupFileList(html, PACfg.PathMemberWork(), "member_work", "FILE_LIST_MEMBER", "メンバー", form)
+
+        If m.GetBoolean("doDLLocalFile") Then
+            '   ローカル用ファイル構成整備
+            PALocalFileManager.flash(form)
+        End If
+
+        Dim file As String = New IO.FileInfo(IO.Path.Combine(PACfg.PathSnsRoot(), "index.html")).FullName
+        PAUtils.WriteTextPA(file, html)
+        AddInfoMessage(file & "に書き出しました。")
+
+    End Sub
+
+    Sub RebuildIndexInit(ByRef form As PAForm)
+        Dim run As Boolean = False
+        If Not IO.File.Exists(PACfg.PathCss()) Then
+            run = True
+        End If
+        If Not IO.File.Exists(PACfg.PathProfItems()) Then
+            run = True
+        End If
+        If run Then
+            Try
+                Dim cookie As New System.Net.CookieContainer()
+                PAUtils.DLCommon(form.TextBoxUserName.Text, form.TextBoxPassword.Text, cookie, form)
+            Catch ex As Exception
+                AddWarnMessage("再構成に必要なファイルの一部が取得できませんでした。")
+            End Try
+        End If
+
+        NSUtils.MkDirAll(PACfg.PathJsDir)
+
+        Dim pathjs_jq As String = IO.Path.Combine(PACfg.PathJsDir, "jQuery.js")
+        Dim pathjs_napa As String = IO.Path.Combine(PACfg.PathJsDir, "drasaRel.js")
+        Dim pathjs_pne As String = IO.Path.Combine(PACfg.PathJsDir, "pne.js")
+
+        PAUtils.destText(pathjs_jq, "js.jQuery.js")
+        PAUtils.destText(pathjs_napa, "js.drasaRel.js")
+        PAUtils.destText(pathjs_pne, "js.pne.js")
+
+        If IO.Directory.Exists(PACfg.PathDiaryWork()) Then
+            Dim pathcmd As String = IO.Path.Combine(PACfg.PathDiaryWork(), "cmd")
+            Dim pathopenpne As String = IO.Path.Combine(pathcmd, "openpne")
+            NSUtils.MkDirAll(pathcmd)
+            NSUtils.MkDirAll(pathopenpne)
+
+            Dim pathcmd_youtube As String = IO.Path.Combine(pathcmd, "www.youtube.com.js")
+            Dim pathopenpne_pc_page_fh_album As String = IO.Path.Combine(pathopenpne, "pc_page_fh_album.js")
+            Dim pathopenpne_pc_page_fh_album_image_show As String = IO.Path.Combine(pathopenpne, "pc_page_fh_album_image_show.js")
+
+            PAUtils.destText(pathcmd_youtube, "diary.cmd.www.youtube.com.js")
+            PAUtils.destText(pathopenpne_pc_page_fh_album, "diary.cmd.openpne.pc_page_fh_album.js")
+            PAUtils.destText(pathopenpne_pc_page_fh_album_image_show, "diary.cmd.openpne.pc_page_fh_album_image_show.js")
+
+        End If
+
+    End Sub
+
+    Private Shared Function FullupFileList(ByVal html As String, ByVal path_work As String, ByVal dir_name As String, ByVal inner_tpl_name As String, ByVal label As String, ByRef form As PAForm) As String
+        If IO.Directory.Exists(path_work) Then
+            Dim files As New List(Of String)
+            For Each f As String In IO.Directory.GetFiles(path_work)
+                Dim fi As New IO.FileInfo(f)
+                If Not fi.Name.StartsWith("f_") Then
+                ElseIf fi.Extension <> ".html" Then
+                Else
+                    files.Add(fi.Name)
+                End If
+            Next
+            files.Sort(New RenbanComparer)
+            Dim cnt As Integer = 0
+            form.ProgressBar.Minimum = 0
+            form.ProgressBar.Maximum = (files.Count)
+            Dim list As New System.Text.StringBuilder()
+            For Each file As String In files
+
+                cnt += 1
+                form.ProgressBar.Value = cnt
+                form.DisplayMessage("再構成後の" & label & "をindex.htmlに組み込み中：" & file)
+                Dim txt As String = PATplManager.GetTpl("tpl_index.txt/" & inner_tpl_name)
+                txt = txt.Replace("{[DIR_NAME]}", dir_name)
+                txt = txt.Replace("{[FILE_NAME]}", file)
+                list.Append(txt)
+            Next
+            Dim l As String = list.ToString()
+            If l.Trim() = "" Then
+                Return PATplManager.ReplaceInner(html, inner_tpl_name, "ファイルなし")
+            Else
+                Return PATplManager.ReplaceInner(html, inner_tpl_name, list.ToString())
+            End If
+        Else
+            Return PATplManager.ReplaceInner(html, inner_tpl_name, "未ダウンロード")
+        End If
+    End Function
+
+    Public Sub TestSort()
+        Dim files As String() = {"f_d_10.html", "f_d_7.html", "f_msg_10.html", "f_msg_7.html", "f_album_2.html"}
+
+    End Sub
+
+    Private Class RenbanComparer
+        Implements IComparer(Of String)
+
+        Public Function Compare(x As String, y As String) As Integer Implements System.Collections.Generic.IComparer(Of String).Compare
+
+            Dim d As Integer = 0
+            If x.StartsWith("f_d_") Then
+                Dim has As String = x
+                has = has.Replace("f_d_", "")
+                has = has.Replace(".html", "")
+                Dim hbs As String = y
+                hbs = hbs.Replace("f_d_", "")
+                hbs = hbs.Replace(".html", "")
+                d = Val(has) - Val(hbs)
+            End If
+            If x.StartsWith("f_commu_") Or x.StartsWith("f_topic_") Then
+                If x.StartsWith("f_commu_") And y.StartsWith("f_topic_") Then
+                    d = 1
+                ElseIf x.StartsWith("f_topic_") And y.StartsWith("f_commu_") Then
+                    d = -1
+                Else
+                    Dim has As String = x
+                    has = has.Replace("f_commu_", "")
+                    has = has.Replace("f_topic_", "")
+                    has = has.Replace(".html", "")
+                    Dim hbs As String = y
+                    hbs = hbs.Replace("f_commu_", "")
+                    hbs = hbs.Replace("f_topic_", "")
+                    hbs = hbs.Replace(".html", "")
+                    d = Val(has) - Val(hbs)
+                End If
+            End If
+            If x.StartsWith("f_msg_") Then
+                Dim has As String = x
+                has = has.Replace("f_msg_", "")
+                has = has.Replace(".html", "")
+                Dim hbs As String = y
+                hbs = hbs.Replace("f_msg_", "")
+                hbs = hbs.Replace(".html", "")
+                d = Val(has) - Val(hbs)
+            End If
+            If x.StartsWith("f_album_") Then
+                If x.Contains("_image_") And Not y.Contains("_image_") Then
+                    d = 1
+                ElseIf Not x.Contains("_image_") And y.Contains("_image_") Then
+                    d = -1
+                ElseIf Not x.Contains("_image_") Then
+                    Dim has As String = x
+                    has = has.Replace("f_album_", "")
+                    has = has.Replace(".html", "")
+                    Dim hbs As String = y
+                    hbs = hbs.Replace("f_album_", "")
+                    hbs = hbs.Replace(".html", "")
+                    d = Val(has) - Val(hbs)
+                Else
+                    Dim hbs As String = x
+                    hbs = hbs.Replace("f_album_", "")
+                    hbs = hbs.Replace(".html", "")
+                    Dim ha As String = PickoutBefore(hbs, "_")
+                    Dim hbs_y As String = y
+                    hbs_y = hbs_y.Replace("f_album_", "")
+                    hbs_y = hbs_y.Replace(".html", "")
+                    Dim hb As String = PickoutBefore(hbs_y, "_")
+                    d = Val(ha) - Val(hb)
+                    If d = 0 Then
+                        '   同じアルバム
+                        hbs = PickoutAfter(hbs, "image_")
+                        hbs_y = PickoutAfter(hbs_y, "image_")
+                        d = Val(hbs) - Val(hbs_y)
+                    End If
+
+                End If
+            End If
+            If x.StartsWith("f_m_") Then
+                Dim has As String = x
+                has = has.Replace("f_m_", "")
+                has = has.Replace(".html", "")
+                Dim hbs As String = y
+                hbs = hbs.Replace("f_m_", "")
+                hbs = hbs.Replace(".html", "")
+                d = Val(has) - Val(hbs)
+            End If
+
+            Return d
+        End Function
+
+    End Class
+
+End Class
