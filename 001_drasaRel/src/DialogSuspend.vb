@@ -49,6 +49,20 @@ Public Class DialogSuspend
         Return status = STATUS_END
     End Function
 
+    ''' <summary>
+    ''' Throws SuspendException once the button has been pressed; otherwise moves the progress bar
+    ''' on by the step, starting again from 0 past 100. The dialog lives on its own thread.
+    ''' </summary>
+    Public Sub SuspendCheck(ByVal stepValue As Integer)
+        If _ds Is Nothing Then Exit Sub
+        If _ds.status = STATUS_SUSPEND_WAIT Then
+            Throw New SuspendException
+        End If
+        If _ds.IsHandleCreated Then
+            _ds.BeginInvoke(New SuspendCheckDG(Sub() _ds.ProgressBar1.Value = (_ds.ProgressBar1.Value + stepValue) Mod 101))
+        End If
+    End Sub
+
     Class SuspendException : Inherits Exception
     End Class
 

@@ -11,7 +11,7 @@ Public MustInherit Class PAAction
     Protected susctr As New DialogSuspend
 
     Public Class PAInVo
-        Implements NSAction.I_InVo
+        Implements NSAction.I_InVo, ScoreView.SVInVo
 
         Public _paform As PAForm
         Public _showFinPop As Boolean

@@ -131,7 +131,7 @@ Public Class RebuildMsg : Inherits PAAction
 			cnt = cnt + 1
 			form.ProgressBar.Value = cnt
 			form.DisplayMessage("メッセージファイルの再構成＆書き出し中：" & fm.title)
-			Dim tpl_msg As String = TPL_MSG
+			Dim tpl_msg As String = RebuildMsg.TPL_MSG
 			tpl_msg = tpl_msg.Replace("{[SNS名]}", PACfg.SnsName())
 			tpl_msg = tpl_msg.Replace("{[CSS_NAME]}", PACfg.CssName())
 			tpl_msg = tpl_msg.Replace("{[ファイル名]}", fm.FileName_F())

@@ -181,6 +181,10 @@ Public Class ScoreView
         outVo = res
     End Sub
 
+    Public Interface SVInVo
+        Inherits NSAction.I_InVo
+    End Interface
+
     Public Class SVOutVo
         Implements NSAction.I_OutVo
         Public count_diary As String
