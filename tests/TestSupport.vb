@@ -15,9 +15,24 @@ Public Class Work
         Directory.CreateDirectory(Dir)
         Environment.CurrentDirectory = Dir
         If createRoot Then Directory.CreateDirectory(PAUtils.PATH_APP_ROOT)
-        ' The selected SNS of an earlier test lies in another folder: forget it, as a new process would.
+        ForgetSelection()
+    End Sub
+
+    ''' <summary>
+    ''' The selected SNS of an earlier test or window: a new process starts without it.
+    ''' </summary>
+    Private Shared Sub ForgetSelection()
         GetType(PACfg).GetField("_instance", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
     End Sub
+
+    ''' <summary>
+    ''' Closes the main window and starts the program's form again, as a new start would.
+    ''' </summary>
+    Public Function Restart() As PAForm
+        drasaRel.My.MyProject.Forms.PAForm.Close()
+        ForgetSelection()
+        Return Form()
+    End Function
 
     ''' <summary>
     ''' The program's main form: its default instance, shown, as the start makes it.

@@ -10,8 +10,19 @@ Public Class DialogSuspend
         _thread.Start()
     End Sub
 
+    ''' <summary>
+    ''' Ends the dialog's loop through STATUS_END and closes it on its own thread, so that its modal
+    ''' loop ends and gives the other windows back.
+    ''' </summary>
     Friend Sub [Stop]()
-        _thread.Abort()
+        While _thread.IsAlive
+            Dim ds As DialogSuspend = _ds
+            If ds IsNot Nothing AndAlso ds.IsHandleCreated AndAlso ds.Visible Then
+                ds.status = STATUS_END
+                ds.Invoke(New SuspendCheckDG(AddressOf ds.Close))
+            End If
+            _thread.Join(50)
+        End While
     End Sub
 
     ''' <summary>
