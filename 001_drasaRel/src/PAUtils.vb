@@ -340,8 +340,8 @@ Public Class PAUtils
     Public Shared Function NicknameWithLink(ByRef nicknameWithLinkCash As NSMap, ByVal nickname As String, ByVal member_id As String) As String
         If IsNothing(nicknameWithLinkCash) Then
             nicknameWithLinkCash = New NSMap
-            If Directory.Exists(PAUtils.PATH_APP_ROOT & PAUtils.DIR_SEPARATOR & PAUtils.DIR_MEMBER_NAME) Then
-                For Each mpath As String In Directory.GetFiles(PAUtils.PATH_APP_ROOT & PAUtils.DIR_SEPARATOR & PAUtils.DIR_MEMBER_NAME)
+            If Directory.Exists(PACfg.PathMemberWork()) Then
+                For Each mpath As String In Directory.GetFiles(PACfg.PathMemberWork())
                     Dim fileName As String = New FileInfo(mpath).Name
                     If fileName.StartsWith("m_prof_") AndAlso fileName.EndsWith(".html") Then
                         nicknameWithLinkCash.Put(fileName, fileName)

@@ -158,10 +158,10 @@ Public Class RebuildCommu
             If (topic_y Is Nothing) Then
                 topic_y = New PneTopic
                 topic_y.topic_id = ai1
-            End If
 
-            ' リストに追加
-            topic_list.Add(topic_y)
+                ' リストに追加
+                topic_list.Add(topic_y)
+            End If
 
             ' The community ID is the target_c_commu_id value taken from the page's link line.
             s2 = NSUtils.PickoutText(comment_s, "<div class=""parts linkLine""><ul class=""moreInfo"">(.*?)</ul></div>")

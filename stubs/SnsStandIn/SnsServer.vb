@@ -217,6 +217,13 @@ Public Class SnsServer
         Return D(e).ToString(format, CultureInfo.InvariantCulture)
     End Function
 
+    ''' <summary>
+    ''' The text of an entry as markup: it may hold tags, such as pictures of the skin.
+    ''' </summary>
+    Private Shared Function Text(ByVal e As XElement) As String
+        Return String.Concat(e.<text>.Nodes())
+    End Function
+
     Private Function Member(ByVal id As String) As XElement
         Return _data.<member>.FirstOrDefault(Function(m) m.@id = id)
     End Function
@@ -347,7 +354,7 @@ Public Class SnsServer
         Dim idx As Integer = own.IndexOf(x)
         Dim sb As New StringBuilder("<div class=""dparts diaryDetailBox""><div class=""parts"">" & vbLf & "<div class=""partsHeading""><h3>" & Member(x.@member).@nickname & "さんの日記</h3></div>" & vbLf)
         sb.Append("<dl>" & vbLf & "<dt>" & Fmt(x, "yyyy年<br />MM月dd日<br />HH:mm") & "</dt>" & vbLf & "<dd>" & vbLf & "<div class=""title"">" & vbLf & "<p class=""heading"">" & x.@title & "</p>" & vbLf & "</div>" & vbLf)
-        sb.Append("<div class=""body"">" & vbLf & PhotoList(x) & x.<text>.Value & vbLf & "</div>" & vbLf & "</dd>" & vbLf & "</dl>" & vbLf)
+        sb.Append("<div class=""body"">" & vbLf & PhotoList(x) & Text(x) & vbLf & "</div>" & vbLf & "</dd>" & vbLf & "</dl>" & vbLf)
         sb.Append("<div class=""block""><p class=""public"">" & vbLf & "（" & x.@public & "）" & vbLf & "</p></div>" & vbLf)
         sb.Append("<form action=""./"" method=""get""><ul class=""moreInfo button"">" & vbLf & "<li><input type=""submit"" class=""input_submit"" value=""　編　集　"" /></li>" & vbLf & "</ul></form>" & vbLf & "</div></div>" & vbLf)
         sb.Append("<div class=""parts prevNextLinkLine"">")
@@ -373,7 +380,7 @@ Public Class SnsServer
             Dim dt As String = Fmt(c, "yyyy年<br />MM月dd日<br />HH:mm")
             If box = "target_c_diary_comment_id" Then dt &= "<br /><input type=""checkbox"" name=""" & box & "[]"" value=""" & seq & """ class=""input_checkbox"" />"
             sb.Append("<dl>" & vbLf & "<dt>" & dt & "</dt>" & vbLf & "<dd>" & vbLf & "<div class=""title"">" & vbLf & "<p class=""heading""><strong>" & seq & "</strong>:" & MemberLink(c.@member) & "</p>" & vbLf & "</div>" & vbLf)
-            sb.Append("<div class=""body"">" & vbLf & PhotoList(c) & "<p class=""text"">" & c.<text>.Value & "</p>" & vbLf & "</div>" & vbLf & "</dd>" & vbLf & "</dl>" & vbLf)
+            sb.Append("<div class=""body"">" & vbLf & PhotoList(c) & "<p class=""text"">" & Text(c) & "</p>" & vbLf & "</div>" & vbLf & "</dd>" & vbLf & "</dl>" & vbLf)
         Next
         If HasMore(all, page) Then sb.Append("<p><a href=""./?m=pc&amp;" & link & "&amp;page_size=100#commentList"">100件ずつ表示</a></p>" & vbLf)
         Return sb.Append("</div></div>").ToString()
@@ -427,7 +434,7 @@ Public Class SnsServer
         Dim sb As New StringBuilder("<div class=""dparts messageDetailBox""><div class=""parts"">" & vbLf & "<div class=""partsHeading""><h3>メッセージの詳細</h3></div>" & vbLf & "<table>" & vbLf)
         sb.Append(If(kind = "inbox", "<tr><th>差出人</th>" & vbLf & "<td>" & MemberLink(x.@from), "<tr><th>宛 先</th>" & vbLf & "<td>" & MemberLink(x.@to)) & "</td></tr>" & vbLf)
         sb.Append("<tr><th>日付</th>" & vbLf & "<td>" & Fmt(x, "yyyy年MM月dd日 HH:mm") & "</td></tr>" & vbLf & "<tr><th>件名</th>" & vbLf & "<td>" & x.@subject & "</td></tr>" & vbLf & "</table>" & vbLf)
-        sb.Append("<div class=""block"">" & vbLf & PhotoList(x) & "<p class=""text"">" & x.<text>.Value & "</p>" & vbLf & "</div>" & vbLf)
+        sb.Append("<div class=""block"">" & vbLf & PhotoList(x) & "<p class=""text"">" & Text(x) & "</p>" & vbLf & "</div>" & vbLf)
         sb.Append("<div class=""block prevNextLinkLine"">")
         If idx + 1 < all.Count Then sb.Append("<p class=""prev""><a href=""./?m=pc&amp;a=page_h_message&amp;target_c_message_id=" & all(idx + 1).@id & "&amp;box=" & kind & """>前のメッセージ</a></p>")
         If idx > 0 Then sb.Append("<p class=""next""><a href=""./?m=pc&amp;a=page_h_message&amp;target_c_message_id=" & all(idx - 1).@id & "&amp;box=" & kind & """>次のメッセージ</a></p>")
@@ -444,7 +451,7 @@ Public Class SnsServer
             sb.Append("<div class=""dparts albumList""><div class=""parts"">" & vbLf & "<div class=""partsHeading""><h3>アルバム一覧</h3></div>" & vbLf)
             For Each x As XElement In shown
                 sb.Append("<table>" & vbLf & "<tr>" & vbLf & "<td class=""photo"" rowspan=""4""><a href=""./?m=pc&amp;a=page_fh_album&amp;target_c_album_id=" & x.@id & """><img src=""./img.php?filename=" & x.@cover & "&amp;w=120&amp;h=120&amp;m=pc"" alt="""" /></a></td>" & vbLf)
-                sb.Append("<th>タイトル</th>" & vbLf & "<td colspan=""2"">" & x.@title & "</td>" & vbLf & "</tr>" & vbLf & "<tr>" & vbLf & "<th>説明文</th>" & vbLf & "<td colspan=""2"">" & x.<text>.Value & "</td>" & vbLf & "</tr>" & vbLf)
+                sb.Append("<th>タイトル</th>" & vbLf & "<td colspan=""2"">" & x.@title & "</td>" & vbLf & "</tr>" & vbLf & "<tr>" & vbLf & "<th>説明文</th>" & vbLf & "<td colspan=""2"">" & Text(x) & "</td>" & vbLf & "</tr>" & vbLf)
                 sb.Append("<tr>" & vbLf & "<th>公開範囲</th>" & vbLf & "<td colspan=""2"">" & x.@public & "</td>" & vbLf & "</tr>" & vbLf & "<tr>" & vbLf & "<th>作成日時</th>" & vbLf & "<td colspan=""2"">" & Fmt(x, "yyyy年MM月dd日 HH:mm") & "</td>" & vbLf & "</tr>" & vbLf & "</table>" & vbLf)
             Next
             If HasMore(all, page) Then sb.Append(MoreLink("page_fh_album_list", "&amp;target_c_member_id=" & member_id, page + 1))
@@ -458,7 +465,7 @@ Public Class SnsServer
         If x Is Nothing Then Return Nothing
         Dim sb As New StringBuilder("<div class=""dparts albumDetailBox""><div class=""parts"">" & vbLf & "<div class=""partsHeading""><h3>アルバム</h3></div>" & vbLf & "<table>" & vbLf & "<tr>" & vbLf & "<td class=""photo"" rowspan=""5"">" & vbLf)
         sb.Append("<a href=""./img.php?filename=" & x.@cover & "&amp;m=pc"" target=""_blank""><img src=""./img.php?filename=" & x.@cover & "&amp;w=180&amp;h=180&amp;m=pc"" alt="""" /></a></td>" & vbLf)
-        sb.Append("<th>タイトル</th>" & vbLf & "<td>" & x.@title & "</td>" & vbLf & "</tr>" & vbLf & "<tr>" & vbLf & "<th>説明文</th>" & vbLf & "<td>" & x.<text>.Value & "</td>" & vbLf & "</tr>" & vbLf)
+        sb.Append("<th>タイトル</th>" & vbLf & "<td>" & x.@title & "</td>" & vbLf & "</tr>" & vbLf & "<tr>" & vbLf & "<th>説明文</th>" & vbLf & "<td>" & Text(x) & "</td>" & vbLf & "</tr>" & vbLf)
         sb.Append("<tr>" & vbLf & "<th>公開範囲</th>" & vbLf & "<td>" & x.@public & "</td>" & vbLf & "</tr>" & vbLf & "<tr>" & vbLf & "<th>作成日時</th>" & vbLf & "<td>" & Fmt(x, "yyyy年MM月dd日 HH:mm") & "</td>" & vbLf & "</tr>" & vbLf & "</table>" & vbLf & "</div></div>" & vbLf)
         Dim shown As List(Of XElement) = PageOf(x.<photo>, page)
         If shown.Count > 0 Then
@@ -492,7 +499,7 @@ Public Class SnsServer
         sb.Append("<div class=""partsHeading""><h3>コミュニティ情報</h3></div>" & vbLf & "<table>" & vbLf & "<tr><th>コミュニティ名</th><td>" & c.@name & "</td></tr>" & vbLf)
         sb.Append("<tr><th>開設日</th><td>" & Fmt(c, "yyyy年MM月dd日") & "</td></tr>" & vbLf & "<tr><th>管理者</th><td>" & MemberLink(c.@admin) & "</td></tr>" & vbLf)
         sb.Append("<tr><th>カテゴリ</th><td>" & c.@category & "</td></tr>" & vbLf & "<tr><th>メンバー数</th><td>" & c.@members & "人</td></tr>" & vbLf)
-        sb.Append("<tr><th>参加条件と<br />公開範囲</th><td>" & c.@conditions & "</td></tr>" & vbLf & "<tr><th>コミュニティ<br />説明文</th><td>" & c.<text>.Value & "</td></tr>" & vbLf & "</table>" & vbLf)
+        sb.Append("<tr><th>参加条件と<br />公開範囲</th><td>" & c.@conditions & "</td></tr>" & vbLf & "<tr><th>コミュニティ<br />説明文</th><td>" & Text(c) & "</td></tr>" & vbLf & "</table>" & vbLf)
         Return Layout("コミュニティ", sb.Append(CommuLinks(id)).ToString())
     End Function
 
@@ -518,7 +525,7 @@ Public Class SnsServer
         Dim sb As New StringBuilder("<div class=""dparts topicDetailBox""><div class=""parts"">" & vbLf & "<div class=""partsHeading""><h3>[" & t.Parent.@name & "] トピック</h3></div>" & vbLf)
         sb.Append("<dl>" & vbLf & "<dt>" & Fmt(t, "yyyy年MM月dd日<br />HH:mm") & "</dt>" & vbLf & "<dd>" & vbLf & "<div class=""title"">" & vbLf & "<p>" & t.@title & "</p>" & vbLf & "</div>" & vbLf)
         sb.Append("<div class=""name"">" & vbLf & "<p>" & MemberLink(t.@member) & "</p>" & vbLf & "</div>" & vbLf)
-        sb.Append("<div class=""body"">" & vbLf & PhotoList(t) & "<p class=""text"">" & t.<text>.Value & "</p>" & vbLf & "</div>" & vbLf & "</dd>" & vbLf & "</dl>" & vbLf & "</div></div>" & vbLf)
+        sb.Append("<div class=""body"">" & vbLf & PhotoList(t) & "<p class=""text"">" & Text(t) & "</p>" & vbLf & "</div>" & vbLf & "</dd>" & vbLf & "</dl>" & vbLf & "</div></div>" & vbLf)
         sb.Append(CommuLinks(t.Parent.@id) & vbLf)
         sb.Append(Comments(t, page, "", "a=page_c_topic_detail&amp;target_c_commu_topic_id=" & id, "書き込み"))
         Return Layout("トピック", sb.ToString())
