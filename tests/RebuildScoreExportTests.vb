@@ -65,6 +65,22 @@ Public Class RebuildScoreExportTests
         Return File.ReadAllText(w.SnsPath({"MySNS1"}.Concat(parts).ToArray()))
     End Function
 
+    ''' <summary>
+    ''' A folder that already holds a file, chosen in the folder dialog when the export asks.
+    ''' </summary>
+    Private Shared Function ExportFolder(ByVal w As Work, ByVal a As Answerer) As String
+        Dim target As String = Path.Combine(w.Dir, "export")
+        Directory.CreateDirectory(target)
+        File.WriteAllText(Path.Combine(target, "old.txt"), "")
+        a.OnDialog = Function(f)
+                         If f.GetType().Name <> "DialogForm" Then Return False
+                         CType(f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), FolderBrowserDialog).SelectedPath = target
+                         f.DialogResult = DialogResult.OK
+                         Return True
+                     End Function
+        Return target
+    End Function
+
     <Fact>
     Public Sub RebuildWritesEveryKindOfPageAndTheIndex()
         Using w As New Work(), a As New Answerer()
@@ -141,15 +157,7 @@ Public Class RebuildScoreExportTests
         Using w As New Work(), a As New Answerer()
             Dim form As PAForm = _archive.CopyTo(w, AllKinds)
             form.ButtonRebuild.PerformClick()
-            Dim target As String = Path.Combine(w.Dir, "export")
-            Directory.CreateDirectory(target)
-            File.WriteAllText(Path.Combine(target, "old.txt"), "")
-            a.OnDialog = Function(f)
-                             If f.GetType().Name <> "DialogForm" Then Return False
-                             CType(f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), FolderBrowserDialog).SelectedPath = target
-                             f.DialogResult = DialogResult.OK
-                             Return True
-                         End Function
+            Dim target As String = ExportFolder(w, a)
             form.ButtonExport.PerformClick()
             Assert.True(a.Has("をエクスポートしますか？"))
             Assert.True(a.Has("エクスポート先が空ではありません。つづけますか？"))
@@ -167,15 +175,7 @@ Public Class RebuildScoreExportTests
         Using w As New Work(), a As New Answerer()
             Dim form As PAForm = _archive.CopyTo(w, "diary_work")
             Call New RebuildIndex().executeMain(form)
-            Dim target As String = Path.Combine(w.Dir, "export")
-            Directory.CreateDirectory(target)
-            File.WriteAllText(Path.Combine(target, "old.txt"), "")
-            a.OnDialog = Function(f)
-                             If f.GetType().Name <> "DialogForm" Then Return False
-                             CType(f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), FolderBrowserDialog).SelectedPath = target
-                             f.DialogResult = DialogResult.OK
-                             Return True
-                         End Function
+            Dim target As String = ExportFolder(w, a)
             a.Confirms.Enqueue(False)
             PAForm.ActionInvoker(form, Export.getActionId())
             a.Confirms.Enqueue(True)
