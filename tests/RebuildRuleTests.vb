@@ -39,13 +39,16 @@ Public Class RebuildRuleTests
     End Sub
 
     <Fact>
-    Public Sub EveryResourceThatPATestNamesIsThereAndNotEmpty()
-        Dim names As String() = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_drasaRel", "src", "PATest.vb")) _
-            .Where(Function(l) l.Contains("ReadResource(""")).Select(Function(l) l.Split(""""c)(1)).ToArray()
-        Assert.Equal(17, names.Length)
-        For Each name As String In names
-            Assert.False(String.IsNullOrWhiteSpace(PAUtils.ReadResource(name)), name)
-        Next
-        Assert.Contains("META.desc=", PAUtils.ReadResource("extensions_mysns.txt"))
+    Public Sub AMysnsSiteGetsItsExtensionsShownOnFirstUse()
+        Using w As New Work(), a As New Answerer()
+            Directory.CreateDirectory(w.SnsPath("M1"))
+            PACfg.GetInstance().AddSettings("M1", "http://www.mysns.tv/m1/", "PNE2")
+            PACfg.ChangeSettings("M1")
+            Assert.True(File.Exists(w.SnsPath("M1", "extension", "extensions.txt")))
+            Assert.Equal("default", PACfg.GetExtensions("PAUtils.1", "default"))
+            Assert.Equal("default", PACfg.GetExtensions("PAUtils.1", "default"))
+            Assert.Single(a.Messages)
+            Assert.StartsWith("お知らせ:MYSNS.TV" & vbCrLf & "MYSNS.TVの拡張設定", a.Messages(0))
+        End Using
     End Sub
 End Class
