@@ -32,17 +32,21 @@ Public Class SnsJobTests
     End Sub
 
     <Fact>
-    Public Sub AddRefusesAnIdTwiceAndASiteThatRefusesRobots()
+    Public Sub AddRefusesAnIdTwiceASiteOfAnotherKindAndOneThatRefusesRobots()
         Using w As New Work(), site As New Site(), robots As New Site("robots.xml"), a As New Answerer()
             Dim form As PAForm = w.Form()
             site.Register(form)
             a.OnDialog = AddDialog({"MySNS1", site.Url})
             form.ButtonAddSNS.PerformClick()
             Assert.True(a.Has("このSNSはすでに登録されています。"))
+            a.OnDialog = AddDialog({"Other1", site.Url & "skin/top/"})
+            form.ButtonAddSNS.PerformClick()
+            Assert.True(a.Has("対応していない形式です。プログラムのカスタマイズが必要です。:URL " & site.Url & "skin/top/"))
             a.OnDialog = AddDialog({"Robots1", robots.Url})
             form.ButtonAddSNS.PerformClick()
             Assert.True(a.Has("noindex,nofollow"))
             Assert.False(Directory.Exists(w.SnsPath("Robots1")))
+            Assert.False(Directory.Exists(w.SnsPath("Other1")))
         End Using
     End Sub
 

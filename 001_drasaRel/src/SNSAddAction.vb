@@ -50,7 +50,7 @@ Public Class SNSAddAction
         If "PNE2".Equals(sns_type) OrElse "FC2".Equals(sns_type) Then
             sns_type_valid = sns_type
         Else
-            Throw New PAException("TYPE_INVALIDATE_FORMAT", "URL " & PACfg.UrlBase)
+            Throw New PAException("TYPE_INVALIDATE_FORMAT", "URL " & snsurl)
         End If
 
         PAUtils.AlowAccessHtml(html_response)
