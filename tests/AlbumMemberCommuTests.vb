@@ -1,8 +1,4 @@
 Public Class AlbumMemberCommuTests
-    Private Shared Function Saved(ByVal w As Work, ByVal folder As String) As String()
-        Return Directory.GetFiles(w.SnsPath("MySNS1", folder)).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray()
-    End Function
-
     <Fact>
     Public Sub AlbumCheckListsTheAlbumsAndDownloadResumesFromTheSelectedOne()
         Using w As New Work(), site As New Site(), a As New Answerer()
@@ -15,7 +11,7 @@ Public Class AlbumMemberCommuTests
             form.ComboBoxAlbums.SelectedIndex = 1
             PAForm.ActionInvoker(form, DLAlbum.getActionId())
             Assert.Equal({"a_701.jpg", "a_701_1.jpg", "a_701_2.jpg", "a_701_3.jpg", "a_list_701_701.html", "album_701_1.html", "album_701_2.html",
-                          "album_701_image_7011.html", "album_701_image_7012.html", "album_701_image_7013.html"}, Saved(w, "album_work"))
+                          "album_701_image_7011.html", "album_701_image_7012.html", "album_701_image_7013.html"}, w.Saved("album_work"))
         End Using
     End Sub
 
@@ -28,7 +24,7 @@ Public Class AlbumMemberCommuTests
             Assert.Equal({"[1] 【マイプロフィール】", "[2] ハナコ", "[3] ジロウ", "[4] シロウ"}, form.ComboBoxFriends.Items.Cast(Of Object).Select(Function(o) o.ToString()))
             form.ComboBoxFriends.SelectedIndex = 2
             PAForm.ActionInvoker(form, DLMember.getActionId())
-            Assert.Equal({"a_list_3_4.html", "m_3.jpg", "m_intro_3.html", "m_intro_4.html", "m_prof_3.html", "m_prof_4.html"}, Saved(w, "member_work"))
+            Assert.Equal({"a_list_3_4.html", "m_3.jpg", "m_intro_3.html", "m_intro_4.html", "m_prof_3.html", "m_prof_4.html"}, w.Saved("member_work"))
             Assert.True(a.Has("一部のプロフィール写真は特殊な方式の為、ダウンロードされません。"))
         End Using
     End Sub
@@ -45,7 +41,7 @@ Public Class AlbumMemberCommuTests
             Assert.True(a.Has("テストコミュのダウンロードを行いますか？"))
             Assert.True(a.Has("3件のトピックを検出しました。"))
             Assert.Equal({"c_801.jpg", "commu_801.html", "t_8012_1.jpg", "t_8012_c2.jpg", "t_list_commu_801_8011_8013.html",
-                          "topic_8011_1.html", "topic_8012_1.html", "topic_8012_2.html", "topic_8013_1.html"}, Saved(w, "commu_work"))
+                          "topic_8011_1.html", "topic_8012_1.html", "topic_8012_2.html", "topic_8013_1.html"}, w.Saved("commu_work"))
             Assert.Equal({"801", "8011", "8012", "8013"}, PACfg.GetCurrentSettings().TopicIdList)
             Dim before As Integer = PAPermission.GetRemainderRequest()
             PAForm.ActionInvoker(form, DLCommu.getActionId())

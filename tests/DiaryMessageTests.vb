@@ -20,7 +20,7 @@ Public Class DiaryMessageTests
             PACfg.GetCurrentSettings().StartYear = M1.Year
             PACfg.GetCurrentSettings().StartMonth = M1.Month
             Call New DLDiary().executeMain(form)
-            Dim saved As String() = Directory.GetFiles(w.SnsPath("MySNS1", "diary_work")).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray()
+            Dim saved As String() = w.Saved("diary_work")
             Assert.Equal({"d_501_1.html", "d_501_1.jpg", "d_501_c1.jpg", "d_502_1.html", "d_502_2.html", "d_503_1.html",
                           "d_list_" & M1.ToString("yyyy_MM") & ".html", "d_list_" & DateTime.Now.ToString("yyyy_MM") & ".html"}, saved)
             Assert.Equal("6", form.LabelRemainderDiaryCount.Text)
@@ -89,7 +89,7 @@ Public Class DiaryMessageTests
             PACfg.GetCurrentSettings().StartMsgYear = M1.Year
             PACfg.GetCurrentSettings().StartMsgMonth = M1.Month
             Call New DLMsg().executeMain(form)
-            Dim saved As String() = Directory.GetFiles(w.SnsPath("MySNS1", "msg_work")).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray()
+            Dim saved As String() = w.Saved("msg_work")
             Assert.Equal({"msg_601.html", "msg_601_1.jpg", "msg_602.html", "msg_603.html", "msg_list_inbox_" & M1.ToString("yyyy_MM") & ".html",
                           "msg_list_inbox_" & DateTime.Now.ToString("yyyy_MM") & ".html", "msg_list_outbox_" & M1.ToString("yyyy_MM") & ".html"}, saved)
             Assert.Contains("<th>宛 先</th>", File.ReadAllText(w.SnsPath("MySNS1", "msg_work", "msg_602.html")))

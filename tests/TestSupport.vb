@@ -47,6 +47,13 @@ Public Class Work
         Return Path.Combine({Dir, "drasaRel"}.Concat(parts).ToArray())
     End Function
 
+    ''' <summary>
+    ''' The names of the files a job saved in a work folder of MySNS1, in order.
+    ''' </summary>
+    Public Function Saved(ByVal folder As String) As String()
+        Return Directory.GetFiles(SnsPath("MySNS1", folder)).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray()
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         drasaRel.My.MyProject.Forms.PAForm = Nothing
         Environment.CurrentDirectory = _oldDir

@@ -188,8 +188,15 @@ Public Class SnsServer
 #End Region
 
 #Region "Markup helpers"
+    ''' <summary>
+    ''' The start of every page, with the robots refusal where the data file asks for it.
+    ''' </summary>
+    Private Function Head() As String
+        Return "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=UTF-8"" />" & If(_data.@robots = "true", "<meta name=""Robots"" content=""noindex,nofollow"">", "")
+    End Function
+
     Private Function Layout(ByVal title As String, ByVal center As String, Optional ByVal side As String = "") As String
-        Return "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=UTF-8"" />" & If(_data.@robots = "true", "<meta name=""Robots"" content=""noindex,nofollow"">", "") &
+        Return Head() &
             "<link rel=""stylesheet"" type=""text/css"" href=""./xhtml_style.php"" /><title>" & If(_data.@name, "SNS") & " " & title & "</title></head><body>" & vbLf &
             "<div id=""Container"">" & vbLf &
             "<div id=""Header""><p><img src=""./skin/default/img/logo.gif"" alt="""" /> <a href=""./?m=pc&amp;a=page_h_home"">ホーム</a> <a href=""./?m=pc&amp;a=do_inc_page_header_logout"">ログアウト</a></p></div>" & vbLf &
@@ -198,7 +205,7 @@ Public Class SnsServer
     End Function
 
     Private Function TopPage() As String
-        Return "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=UTF-8"" />" & If(_data.@robots = "true", "<meta name=""Robots"" content=""noindex,nofollow"">", "") &
+        Return Head() &
             "<title>" & If(_data.@name, "SNS") & "</title></head><body>" & vbLf &
             "<form action=""./"" method=""post"">" & vbLf &
             "<input type=""hidden"" name=""m"" value=""pc"" />" & vbLf &
