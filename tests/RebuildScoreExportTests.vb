@@ -127,13 +127,14 @@ Public Class RebuildScoreExportTests
                                                 sv.ButtonCalcScore.PerformClick()
                                                 shown.AddRange({sv.LabelCountDiary.Text, sv.LabelDiaryDesc.Text, sv.LabelCountMsg.Text, sv.LabelCountAlbum.Text,
                                                                 sv.LabelCountMember.Text, sv.LabelCountMyIntro.Text, sv.LabelMemberDesc.Text, sv.LabelTotalScore.Text})
-                                                sv.Close()
+                                                sv.ButtonClose.PerformClick()
                                             End Sub)
                              Return True
                          End Function
             form.naviui()
             form.ButtonScoreView.PerformClick()
             Assert.Equal({"3ページ", "レベル0 三日坊主", "3通", "4枚", "4人", "25.0%", "レベル1 信頼される民", "15.0"}, shown)
+            Assert.True(form.Enabled)
         End Using
     End Sub
 

@@ -56,8 +56,8 @@ Public Class PAScoreViewForm
     End Sub
 
     Private Sub ButtonClose_Click(sender As Object, e As EventArgs) Handles ButtonClose.Click
-        ' Hiding rather than closing keeps this instance, so the last results stay on the labels
-        ' when it is shown again.
-        Me.Hide()
+        ' Closing ends ShowDialog and gives the owner back its input; a form shown with ShowDialog
+        ' is hidden, not disposed, so this instance and the results on its labels stay.
+        Me.Close()
     End Sub
 End Class
