@@ -9,8 +9,10 @@ Public Class DevMenuTests
     End Function
 
     <Fact>
-    Public Sub UnitTestItemShowsThePATestResultThenNSTestStopsAtTheOutsideHost()
-        Using w As New Work(), a As New Answerer()
+    Public Sub UnitTestItemShowsThePATestThenTheNSTestResultAndTheToast()
+        Dim proxy As Net.IWebProxy = Net.WebRequest.DefaultWebProxy
+        Using w As New Work(), a As New Answerer(), site As New Site()
+            Net.WebRequest.DefaultWebProxy = New Net.WebProxy(site.Url)
             Dim form As PAForm = DebugForm(w)
             Dim results As New List(Of String)
             a.OnDialog = Function(f)
@@ -20,9 +22,15 @@ Public Class DevMenuTests
                              box.BeginInvoke(New MethodInvoker(AddressOf box.ButtonOK.PerformClick))
                              Return True
                          End Function
-            Assert.Throws(Of Net.WebException)(Sub() form.ToolStripMenuItemUT.PerformClick())
-            Assert.Equal(1, results.Count)
+            Try
+                form.ToolStripMenuItemUT.PerformClick()
+            Finally
+                Net.WebRequest.DefaultWebProxy = proxy
+            End Try
+            Assert.Equal(2, results.Count)
             Assert.StartsWith("【PATest】のテスト結果" & vbLf & "テスト実施件数：17" & vbCrLf & "内、エラー件数：0", results(0))
+            Assert.StartsWith("【NSTest】のテスト結果" & vbLf & "テスト実施件数：61", results(1))
+            Assert.Equal("単体テスト完了", Application.OpenForms.OfType(Of NSToastDialog).Single().Label1.Text)
         End Using
     End Sub
 

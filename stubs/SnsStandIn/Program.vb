@@ -1,7 +1,9 @@
 ''' <summary>
 ''' Stand-in for the SNS web server of the "PNE2" kind that drasaRel reads. It is not that server:
 ''' it serves, from a data file, only the pages and pictures the program requests, in the markup
-''' the program's own checks and patterns read. Usage: SnsStandIn.exe PORT DATAFILE
+''' the program's own checks and patterns read, and the page the data file holds for each other host
+''' it names, to requests that come through it as a proxy (http_proxy). Usage: SnsStandIn.exe PORT
+''' DATAFILE
 ''' </summary>
 Module Program
     Sub Main(ByVal args As String())

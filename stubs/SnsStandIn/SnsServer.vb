@@ -3,9 +3,11 @@ Imports System.Net
 Imports System.Text
 
 ''' <summary>
-''' Stand-in for the SNS web server of the "PNE2" kind (see Program.vb). Listens on 127.0.0.1 and
-''' builds every page from the data file. Pages but the top page, the stylesheet and skin images
-''' need a logged-in session (cookie "sid").
+''' Stand-in for the SNS web server of the "PNE2" kind (see Program.vb). Listens on its port for any
+''' host name and builds every page from the data file. A request for a host that the data file
+''' names in a host element, as it comes through this server as a proxy, gets that host's page; any
+''' other is for the SNS. Pages but the top page, the stylesheet and skin images need a logged-in
+''' session (cookie "sid").
 ''' </summary>
 Public Class SnsServer
     Private ReadOnly _port As Integer
@@ -29,7 +31,7 @@ Public Class SnsServer
 
     Public Sub Start()
         _listener = New HttpListener()
-        _listener.Prefixes.Add("http://127.0.0.1:" & _port & "/")
+        _listener.Prefixes.Add("http://*:" & _port & "/")
         _listener.Start()
         Dim t As New Threading.Thread(AddressOf Serve)
         t.IsBackground = True
@@ -62,6 +64,11 @@ Public Class SnsServer
         Dim req As HttpListenerRequest = ctx.Request
         Dim res As HttpListenerResponse = ctx.Response
         Dim path As String = req.Url.AbsolutePath
+        Dim other As XElement = _data.<host>.FirstOrDefault(Function(h) h.@name = req.Url.Host)
+        If other IsNot Nothing Then
+            SendHtml(res, Text(other))
+            Return
+        End If
         If path = "/xhtml_style.php" Then
             Send(res, "text/css", Encoding.UTF8.GetBytes("body { font-size: 80%; color: " & If(_data.@color, "#333") & "; }" & vbLf & "th { text-align: left; }" & vbLf))
             Return
