@@ -50,6 +50,9 @@ Public Class SnsServer
             Catch ex As Exception
                 Exit While
             End Try
+            ' Each answer closes its connection, so no idle connection outlives the listener's
+            ' time-out and is reused by the client after this side closed it.
+            ctx.Response.KeepAlive = False
             Try
                 Handle(ctx)
             Catch ex As Exception
