@@ -30,7 +30,9 @@ Public Class DevMenuTests
             Assert.Equal(2, results.Count)
             Assert.StartsWith("【PATest】のテスト結果" & vbLf & "テスト実施件数：17" & vbCrLf & "内、エラー件数：0", results(0))
             Assert.StartsWith("【NSTest】のテスト結果" & vbLf & "テスト実施件数：61", results(1))
-            Assert.Equal("単体テスト完了", Application.OpenForms.OfType(Of NSToastDialog).Single().Label1.Text)
+            Dim toast As NSToastDialog = Application.OpenForms.OfType(Of NSToastDialog).Single()
+            Assert.Equal("単体テスト完了", toast.Label1.Text)
+            toast.Close()
         End Using
     End Sub
 
