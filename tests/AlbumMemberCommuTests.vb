@@ -47,6 +47,10 @@ Public Class AlbumMemberCommuTests
             PAForm.ActionInvoker(form, DLCommu.getActionId())
             Assert.True(a.Has("前回の作業を継続する場合は"))
             Assert.Equal(4, before - PAPermission.GetRemainderRequest()) ' login, profile, top page, then topic 8013 alone
+            form.TextBoxCommuId.Text = "802"
+            PAForm.ActionInvoker(form, DLCommu.getActionId())
+            Assert.Contains("ダウンロードするトピックがありませんでした。", form.TextBoxMessage.Text)
+            Assert.Contains("commu_802.html", w.Saved("commu_work"))
         End Using
     End Sub
 

@@ -93,7 +93,18 @@ Public Class DevMenuTests
             Dim browser As PAWebBrowserForm = Application.OpenForms.OfType(Of PAWebBrowserForm).Single()
             Assert.True(browser.Visible)
             Assert.Equal("http://mixi.jp/", browser.TextBoxAddress.Text)
+            browser.TextBoxAddress.Text = "mixi.jp"
+            browser.ButtonGo.PerformClick()
             browser.Close()
+            ' The form that HttpPost opens on its own thread answers there until it is closed.
+            PAWebBrowserForm.HttpPost("http://127.0.0.1:1/", "login_form", New Hashtable, Nothing, "ログイン", form)
+            Dim posted As PAWebBrowserForm = Nothing
+            For i As Integer = 1 To 100
+                posted = Application.OpenForms.OfType(Of PAWebBrowserForm).SingleOrDefault()
+                If posted IsNot Nothing AndAlso posted.IsHandleCreated Then Exit For
+                Threading.Thread.Sleep(50)
+            Next
+            Assert.True(posted.BeginInvoke(New MethodInvoker(AddressOf posted.Close)).AsyncWaitHandle.WaitOne(5000))
         End Using
     End Sub
 

@@ -23,6 +23,30 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub APictureCutOffMidwayLeavesNoFile()
+        Using w As New Work()
+            Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            listener.Start()
+            Dim server As New Threading.Thread(Sub()
+                                                   Using client As Net.Sockets.TcpClient = listener.AcceptTcpClient()
+                                                       Dim stream As Net.Sockets.NetworkStream = client.GetStream()
+                                                       Dim reader As New StreamReader(stream)
+                                                       Do While reader.ReadLine() <> ""
+                                                       Loop
+                                                       Dim answer As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Transfer-Encoding: chunked" & vbCrLf & vbCrLf & "a" & vbCrLf & "0123456789" & vbCrLf)
+                                                       stream.Write(answer, 0, answer.Length)
+                                                   End Using
+                                               End Sub)
+            server.Start()
+            Dim target As String = Path.Combine(w.Dir, "cut.jpg")
+            Dim url As String = "http://127.0.0.1:" & CType(listener.LocalEndpoint, Net.IPEndPoint).Port & "/img.php"
+            Assert.Throws(Of Net.WebException)(Sub() PAUtils.HttpGet_ImgStoreAtOnece(url, New Net.CookieContainer, target, "画像", w.Form()))
+            Assert.False(File.Exists(target))
+            listener.Stop()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TrialCountsSavedDiariesAndStopsAtZero()
         Using w As New Work()
             Directory.CreateDirectory(w.SnsPath("T1", "diary_work"))

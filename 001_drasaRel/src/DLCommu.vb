@@ -67,8 +67,9 @@ Public Class DLCommu
         ' example "img.php?filename=a_1.jpg&amp;m=pc" gives "a_1.jpg".
         Dim commu_pict_name As String = zenviTor.NSUtils.PickoutText(commu_pict, "filename=(.*?)m=pc")
         commu_pict_name = zenviTor.NSUtils.PickoutBefore(commu_pict_name, "&")
-        ' A name that would resolve outside the work directory is not downloaded.
-        If IsUnderDir(PACfg.PathCommuWork, commu_pict_name) Then
+        ' An empty name (no photo) or a name that would resolve outside the work directory is not
+        ' downloaded.
+        If commu_pict_name <> "" AndAlso IsUnderDir(PACfg.PathCommuWork, commu_pict_name) Then
             PAUtils.HttpGet_ImgStoreAtOnece(PACfg.UrlBase() & "img.php?filename=" & commu_pict_name & "&m=pc", cc, PACfg.PathCommuWork & commu_pict_name, "コミュニティ写真" & commu_pict_name, form)
         End If
 

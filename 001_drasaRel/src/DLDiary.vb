@@ -80,8 +80,9 @@ Public Class DLDiary
                 For Each d In d_list
 
                     Dim d_id As String = zenviTor.NSUtils.PickoutText(d, PACfg.GetExtensions("DLDiary.3", "<p><a href=""\./\?m=pc\&amp;a=page_fh_diary\&amp;target_c_diary_id=(.*?)\&amp"))
-                    ' An entry whose link does not match the id pattern is skipped.
-                    If d_id = "" Then
+                    ' An entry whose link does not match the id pattern, or whose id would put its
+                    ' pages outside the work directory, is skipped.
+                    If d_id = "" OrElse Not IsUnderDir(PACfg.PathDiaryWork, "d_" & d_id & "_1.html") Then
                         Continue For
                     End If
 

@@ -17,9 +17,9 @@ Public Class Export
     End Function
     Public Overrides Sub executeMain(ByRef form As PAForm)
         Dim srcs As New List(Of IO.FileInfo)
-        ' index.html and the CSS file are added without an existence check.
-        srcs.Add(New IO.FileInfo(PACfg.PathIndexHtml()))
-        srcs.Add(New IO.FileInfo(PACfg.PathCss()))
+        ' index.html and the CSS file are added when they exist.
+        If IO.File.Exists(PACfg.PathIndexHtml()) Then srcs.Add(New IO.FileInfo(PACfg.PathIndexHtml()))
+        If IO.File.Exists(PACfg.PathCss()) Then srcs.Add(New IO.FileInfo(PACfg.PathCss()))
 
         Dim js_dir As New IO.DirectoryInfo(PACfg.PathJsDir())
         If js_dir.Exists() Then

@@ -351,12 +351,14 @@ Public Class PAForm
     Private Sub TextBoxCommuId_Validating(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles TextBoxCommuId.Validating
         If Not IsNumeric(TextBoxCommuId.Text) Then
             NSUtils.MsgErr("コミュニティIDは数値を入力してください。")
+            e.Cancel = True
         End If
     End Sub
 
     Private Sub TextBoxTopicId_Validating(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles TextBoxTopicId.Validating
         If Not IsNumeric(TextBoxTopicId.Text) Then
             NSUtils.MsgErr("トピックIDは数値を入力してください。")
+            e.Cancel = True
         End If
     End Sub
 

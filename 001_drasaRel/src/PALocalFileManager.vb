@@ -59,6 +59,7 @@ Public Class PALocalFileManager
         ' Uses a new, empty container rather than the session cookie from PACfg.
         Dim cookie As New System.Net.CookieContainer()
         Dim existCount As Integer = 0
+        Dim doneCount As Integer = 0
         For idx As Integer = 0 To localPathList.Count - 1
             Dim lpath As String = localPathList(idx)
             Dim url As String = accessUrlLIst(idx)
@@ -77,8 +78,11 @@ Public Class PALocalFileManager
                 ' image.
                 Try
                     Dim fileinfo As New FileInfo(lpath)
+                    ' A path that resolves outside the localfile folder is not downloaded.
+                    If Not fileinfo.FullName.StartsWith(New DirectoryInfo(Path.Combine(PACfg.PathSnsRoot(), "localfile")).FullName & Path.DirectorySeparatorChar) Then Continue For
                     NSUtils.MkDirAll(fileinfo.DirectoryName)
-                    Dim msg As String = "再構成後のHTMLに含まれた画像 " + (idx + 1).ToString + "個目/" + existCount.ToString + vbNewLine + lpath
+                    doneCount = doneCount + 1
+                    Dim msg As String = "再構成後のHTMLに含まれた画像 " + doneCount.ToString + "個目/" + existCount.ToString + vbNewLine + lpath
                     PAUtils.HttpGet_ImgStoreAtOnece(url, cookie, lpath, msg, myForm)
                 Catch ex As Exception
                     'エラーの場合

@@ -74,6 +74,7 @@ Public Class PAUtils
 
         Dim stream As Stream = Nothing
         Dim out As FileStream = Nothing
+        Dim completed As Boolean = False
         Try
             NSUtils.HttpGetStream(url, stream, cookie, REQUEST_TIMEOUT * 1000)
             ' The file is opened only after the response stream exists, so a failed request leaves
@@ -85,6 +86,7 @@ Public Class PAUtils
                 If i = -1 Then Exit While
                 out.WriteByte(Convert.ToByte(i))
             End While
+            completed = True
 
             form.DisplayMessage("【アクセス完了】" & message & "・・・" & INTERVAL & "秒間休憩します。")
             System.Threading.Thread.Sleep(INTERVAL * 1000)
@@ -93,6 +95,8 @@ Public Class PAUtils
         Finally
             If out IsNot Nothing Then
                 out.Close()
+                ' A copy cut off part way is removed, so a later run fetches the picture again.
+                If Not completed Then File.Delete(path)
             End If
             If stream IsNot Nothing Then
                 stream.Close()

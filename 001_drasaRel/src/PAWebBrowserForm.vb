@@ -31,7 +31,7 @@ Public Class PAWebBrowserForm
 
 #Region "MyMethod"
     Private Sub ButtonGo_Click(sender As Object, e As EventArgs) Handles ButtonGo.Click
-        WebBrowser.Navigate(New Uri(TextBoxAddress.Text))
+        DoGet()
     End Sub
 
     Private Sub ButtonPre_Click(sender As Object, e As EventArgs) Handles ButtonPre.Click
@@ -80,7 +80,7 @@ Public Class PAWebBrowserForm
         currentAction = 2
     End Sub
 
-    Private count As Integer = 1
+    Private Shared count As Integer = 1
 
 #End Region
 
@@ -92,27 +92,30 @@ Public Class PAWebBrowserForm
     Public Shared Function HttpPost(ByVal url As String, ByVal submitFormName As String, ByVal params As Hashtable,
                                     ByRef cookie As System.Net.CookieContainer, ByVal accName As String, ByVal form As PAForm) As String
 
-        threadA = New Threading.Thread(New Threading.ThreadStart(AddressOf ThreadMethod))
+        threadA = New Threading.Thread(New Threading.ParameterizedThreadStart(AddressOf ThreadMethod))
         threadA.SetApartmentState(Threading.ApartmentState.STA)
-        threadA.Start()
-        ' The counter on the default form instance picks the thread's action: 1 creates and shows
-        ' the form, 2 fills the email field.
-        My.Forms.PAWebBrowserForm.count += 1
+        ' The counter picks the thread's action: 1 creates and shows the form, 2 fills the email
+        ' field. The thread is handed the value the counter had before this call moved it on.
+        threadA.Start(Threading.Interlocked.Increment(count) - 1)
         Return Nothing
     End Function
 
-    Private Shared Sub ThreadMethod()
-        If My.Forms.PAWebBrowserForm.count = 1 Then
+    Private Shared Sub ThreadMethod(ByVal action As Object)
+        If action = 1 Then
             form = New PAWebBrowserForm()
-            form.Show()
+            ' Run shows the form and keeps this thread's message loop going until it closes.
+            Application.Run(form)
         End If
-        If My.Forms.PAWebBrowserForm.count = 2 Then
-            Dim doc As HtmlElementCollection = form.WebBrowser.Document.All
-            Dim email As HtmlElementCollection = doc.GetElementsByName("email")
-            email(0).InnerText = "test"
+        If action = 2 Then
+            ' The form belongs to the thread that runs its message loop, so the fill runs there.
+            form.Invoke(New MethodInvoker(Sub()
+                                              Dim doc As HtmlElementCollection = form.WebBrowser.Document.All
+                                              Dim email As HtmlElementCollection = doc.GetElementsByName("email")
+                                              email(0).InnerText = "test"
+                                          End Sub))
 
             ' Resets the counter so the next run creates a form again.
-            My.Forms.PAWebBrowserForm.count = 1
+            count = 1
         End If
     End Sub
 #End Region

@@ -25,17 +25,19 @@ Public Class PneImgAreaInfo
         ' A missing or empty file gives 0 x 0, which calcWidthHeight returns unchanged for both
         ' boxes.
         If IO.File.Exists(filepath) Then
-            Dim reader As New System.IO.FileStream(filepath, IO.FileMode.Open, IO.FileAccess.Read)
+            Using reader As New System.IO.FileStream(filepath, IO.FileMode.Open, IO.FileAccess.Read)
 
-            If (reader.Length = 0) Then
-                width = 0
-                height = 0
-            Else
-                width = System.Drawing.Image.FromStream(reader).Width
-                height = System.Drawing.Image.FromStream(reader).Height
-            End If
+                If (reader.Length = 0) Then
+                    width = 0
+                    height = 0
+                Else
+                    Using img As System.Drawing.Image = System.Drawing.Image.FromStream(reader)
+                        width = img.Width
+                        height = img.Height
+                    End Using
+                End If
 
-            reader.Close()
+            End Using
         Else
             width = 0
             height = 0
@@ -78,27 +80,29 @@ Public Class PneImgAreaInfo
         ' dir is joined by plain concatenation, so it must end with a separator.
         If (IO.File.Exists(dir + filename)) Then
 
-            Dim reader As New System.IO.FileStream(dir + filename, IO.FileMode.Open, IO.FileAccess.Read)
+            Using reader As New System.IO.FileStream(dir + filename, IO.FileMode.Open, IO.FileAccess.Read)
 
-            ' Empty, missing and unreadable files all fall back to a 50 x 50 placeholder. It still
-            ' goes through calcWidthHeight, so a maxsize under 50 shrinks it too.
-            If (reader.Length = 0) Then
-                If (IS_DEBUG) Then WriteAddTextPA(PATH_Log, "[WARN ] " + System.DateTime.Now.ToString + " " + dir + filename + "のサイズがゼロ" + vbCr)
-                width = 50
-                height = 50
-            Else
-                Try
-                    width = System.Drawing.Image.FromStream(reader).Width
-                    height = System.Drawing.Image.FromStream(reader).Height
-                Catch ex As System.ArgumentException
-                    ' This warning is written even when IS_DEBUG is off.
-                    WriteAddTextPA(PATH_Log, "[WARN ] " + System.DateTime.Now.ToString + " " + ex.Message + "(このSNSは画像が直接ダウンロードできないタイプ)" + vbCr)
+                ' Empty, missing and unreadable files all fall back to a 50 x 50 placeholder. It still
+                ' goes through calcWidthHeight, so a maxsize under 50 shrinks it too.
+                If (reader.Length = 0) Then
+                    If (IS_DEBUG) Then WriteAddTextPA(PATH_Log, "[WARN ] " + System.DateTime.Now.ToString + " " + dir + filename + "のサイズがゼロ" + vbCr)
                     width = 50
                     height = 50
-                End Try
-            End If
+                Else
+                    Try
+                        Using img As System.Drawing.Image = System.Drawing.Image.FromStream(reader)
+                            width = img.Width
+                            height = img.Height
+                        End Using
+                    Catch ex As System.ArgumentException
+                        ' This warning is written even when IS_DEBUG is off.
+                        WriteAddTextPA(PATH_Log, "[WARN ] " + System.DateTime.Now.ToString + " " + ex.Message + "(このSNSは画像が直接ダウンロードできないタイプ)" + vbCr)
+                        width = 50
+                        height = 50
+                    End Try
+                End If
 
-            reader.Close()
+            End Using
         Else
             If (IS_DEBUG) Then WriteAddTextPA(PATH_Log, "[WARN ] " + System.DateTime.Now.ToString + " " + dir + filename + "が保存されていません。" + vbCr)
             width = 50

@@ -333,7 +333,7 @@ Public Class RebuildCommu
             commu_y.commu_name = NSUtils.PickoutText(comu_s, "<tr><th>コミュニティ名</th><td>(.*?)</td></tr>")
 
             s4 = NSUtils.PickoutText(comu_s, "<p class=""photo""><img src=""(.*?)"" class=""pict"" alt=""コミュニティ写真"" /></p>")
-            commu_y.commu_img_id = NSUtils.PickoutText(comu_s, "filename=(.*?)&amp")
+            commu_y.commu_img_id = NSUtils.PickoutText(s4, "filename=(.*?)&amp")
 
             commu_y.commu_start_date = NSUtils.PickoutText(comu_s, "<tr><th>開設日</th><td>(.*?)</td></tr>")
 
@@ -415,8 +415,8 @@ Public Class RebuildCommu
                     If (s1.Length > 25) Then
                         s1 = s1.Substring(0, 23) + "..."
                     End If
-                    ' The {[連番]} slot receives the topic ID.
-                    s2 = s2.Replace("{[連番]}", y.topic_id)
+                    ' The {[連番]} slot receives the topic's place in the list, from 1.
+                    s2 = s2.Replace("{[連番]}", i1)
                     s2 = s2.Replace("{[ファイル名]}", y.FileName_F)
                     ' The link text is "#", the title, then the comment count in parentheses, for
                     ' example #Hello(12).

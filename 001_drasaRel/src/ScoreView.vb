@@ -145,9 +145,9 @@ Public Class ScoreView
         End Select
 
         Dim Level_Network As String
-        ' intrScore is a Double, so a value between the ranges, such as 2.5 or 9.4, matches no
-        ' range and gets ？？？.
-        Select Case intrScore
+        ' intrScore is the member count plus the self-intro count, a whole number but for floating
+        ' error, so it is rounded before it is matched to a range.
+        Select Case Math.Round(intrScore)
             Case 0 To 2
                 Level_Network = "レベル0"
             Case 3 To 9
