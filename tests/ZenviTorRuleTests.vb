@@ -19,6 +19,7 @@ Public Class ZenviTorRuleTests
         Assert.Equal({"line" & vbCrLf & "two", "x" & vbLf & "y", ""}, csv.GetRow(1))
         Assert.Throws(Of NSCSV.IllegalFormatException)(Function() New NSCSV("a,""b" & vbCrLf & "c"))
         Assert.Equal(0, New NSCSV("").GetRowCount())
+        Assert.Equal({"c", ""}, New NSCSV("a,b" & vbCrLf & "c,").GetRow(1))
     End Sub
 
     <Fact>

@@ -105,8 +105,8 @@ Public Class NSCSV
         Next
 
         ' The text was trimmed, so the last record has no CRLF and is closed here.
-        If value.Length > 0 Then
-            'VALUEが残っている場合
+        If value.Length > 0 OrElse line.Count > 0 Then
+            'VALUEか項目が残っている場合
             line.Add(value.ToString)
             result.Add(line)
         End If

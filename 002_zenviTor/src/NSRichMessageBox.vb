@@ -46,6 +46,7 @@ Public Class NSRichMessageBox
         rmb.Text = caption
         rmb.DisplayMessage(str)
         rmb.ShowDialog()
+        rmb.Dispose()
     End Sub
 
     Private Sub ButtonOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOK.Click

@@ -59,7 +59,7 @@ Public Class NSSw
         For Each key In getInstance()._clockGroup.KeySet
             Dim c As Clock = getInstance()._clockGroup.GetObject(key)
             ' Pads or cuts the key to 20 characters so the totals line up.
-            Dim skey As String = Left(key & "                ", 20)
+            Dim skey As String = Left(key & "                    ", 20)
 
             Console.WriteLine(skey & ":" & c.totalTime.ToString)
         Next

@@ -35,7 +35,7 @@ Public Class NSTest
         ' No match gives an empty string rather than Nothing.
         assert("", NSUtils.PickoutText("id='1' age='10' ;", "name='(.*?)'"))
         assert("taro", NSUtils.PickoutTexts("id='1' name='taro' age='10' ;", "name='(.*?)'")(0))
-        assert(0, NSUtils.PickoutText("id='1' age='10' ;", "name='(.*?)'").Count)
+        assert(0, NSUtils.PickoutTexts("id='1' age='10' ;", "name='(.*?)'").Count)
 
         ' The lazy (.*?) stops each match at the next quote, giving "1", "taro", "10" instead of
         ' one long span.

@@ -348,7 +348,7 @@ Public Class NSUtils
         'Assembly内からリソースを読み込む
         Dim sr As New IO.StreamReader( _
             myAssembly.GetManifestResourceStream(resourceName), _
-            System.Text.Encoding.UTF8)
+            enc)
         Dim returnTxt As String = sr.ReadToEnd()
         sr.Close()
 
@@ -560,11 +560,11 @@ Public Class NSUtils
             httpReq.Timeout = timeout
 
             'データを送信するためのStreamを取得し、書き込む
-            Dim st As IO.Stream = httpReq.GetRequestStream()
-            st.Write(sendBytes, 0, sendBytes.Length)
-
-            ' The request body must be closed before GetResponse sends it.
-            st.Close()
+            ' The request body must be closed before GetResponse sends it; Using closes it also
+            ' when the write fails.
+            Using st As IO.Stream = httpReq.GetRequestStream()
+                st.Write(sendBytes, 0, sendBytes.Length)
+            End Using
 
             'サーバーからの応答を受信するためのWebResponseを取得
             Dim httpRes As System.Net.WebResponse = httpReq.GetResponse()

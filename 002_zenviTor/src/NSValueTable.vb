@@ -126,7 +126,7 @@ Public Class NSValueTable
     Public Function GetValueAsString(ByVal index As Integer, ByVal colName As String) As String
         Return Rows(index).GetString(colName)
     End Function
-    Public Function GetValueAsInteger(ByVal index As Integer, ByVal colName As String) As String
+    Public Function GetValueAsInteger(ByVal index As Integer, ByVal colName As String) As Integer
         Return Rows(index).GetInteger(colName)
     End Function
     Public Function GetValuesAsList(ByVal index As Integer) As List(Of Object)
