@@ -60,6 +60,7 @@ Public Class PALocalFileManager
         Dim cookie As New System.Net.CookieContainer()
         Dim existCount As Integer = 0
         Dim doneCount As Integer = 0
+        Dim localRoot As String = New DirectoryInfo(Path.Combine(PACfg.PathSnsRoot(), "localfile")).FullName & Path.DirectorySeparatorChar
         For idx As Integer = 0 To localPathList.Count - 1
             Dim lpath As String = localPathList(idx)
             Dim url As String = accessUrlLIst(idx)
@@ -79,7 +80,7 @@ Public Class PALocalFileManager
                 Try
                     Dim fileinfo As New FileInfo(lpath)
                     ' A path that resolves outside the localfile folder is not downloaded.
-                    If Not fileinfo.FullName.StartsWith(New DirectoryInfo(Path.Combine(PACfg.PathSnsRoot(), "localfile")).FullName & Path.DirectorySeparatorChar) Then Continue For
+                    If Not fileinfo.FullName.StartsWith(localRoot) Then Continue For
                     NSUtils.MkDirAll(fileinfo.DirectoryName)
                     doneCount = doneCount + 1
                     Dim msg As String = "再構成後のHTMLに含まれた画像 " + doneCount.ToString + "個目/" + existCount.ToString + vbNewLine + lpath
