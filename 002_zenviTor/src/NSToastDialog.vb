@@ -4,14 +4,14 @@ Public Class NSToastDialog
     ''' Holds only the latest toast; earlier ones keep their own timers and close themselves.
     ''' </summary>
     Private Shared toast As NSToastDialog
-    Private token As Integer
+    Private fadeStepsLeft As Integer
 
     Shared Sub ShowTemporary(ByVal msg As String)
         toast = New NSToastDialog()
         toast.StartPosition = FormStartPosition.CenterScreen
         toast.Opacity = 1
         toast.Label1.Text = msg
-        toast.token = 20
+        toast.fadeStepsLeft = 20
         toast.Show()
         toast.Timer1.Enabled = True
         ' 20 ticks of 50 ms fade opacity by 0.05 each, from 1 to 0 in about one second, then
@@ -21,9 +21,9 @@ Public Class NSToastDialog
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        If Me.token > 0 Then
+        If Me.fadeStepsLeft > 0 Then
             Me.Opacity = Me.Opacity - 0.05
-            Me.token = Me.token - 1
+            Me.fadeStepsLeft = Me.fadeStepsLeft - 1
         Else
             Me.Timer1.Enabled = False
             Me.Close()

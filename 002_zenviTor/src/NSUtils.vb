@@ -76,15 +76,11 @@ Public Class NSUtils
     ''' <param name="replacement">置換文字列</param>
     ''' <returns>置換された文字列</returns>
     Public Shared Function RegexRplace(ByVal text As String, ByVal pattern As String, ByVal replacement As String) As String
-        Dim results As New List(Of String)
-
         ' IgnoreCase, and Singleline so that "." also matches line breaks. PickoutTexts and
         ' PickoutGroup use the same options.
         Dim regex As New Regex(pattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
 
-        Dim s As String = regex.Replace(text, replacement)
-
-        Return s
+        Return regex.Replace(text, replacement)
     End Function
 
     ''' <summary>

@@ -22,15 +22,15 @@ Public Class NSValueTable
         createInstance(list2d)
     End Sub
     Public Sub New(ByRef strList2d As List(Of List(Of String)))
-        Dim _2d As New List(Of List(Of Object))
+        Dim objList2d As New List(Of List(Of Object))
         For Each strList As List(Of String) In strList2d
             Dim row As New List(Of Object)
             For Each value As String In strList
                 row.Add(value)
             Next
-            _2d.Add(row)
+            objList2d.Add(row)
         Next
-        createInstance(_2d)
+        createInstance(objList2d)
     End Sub
     ''' <summary>
     ''' Rows are appended to any already present, not replaced. An empty outer list fails at
@@ -81,7 +81,7 @@ Public Class NSValueTable
             Throw New Exception("データの数が見出しの数と一致しません。")
         End If
         Dim m As New NSMap
-        Dim colIndex As String = 0
+        Dim colIndex As Integer = 0
         For Each colName As String In ColumnNames
             m.Put(colName, values(colIndex))
             colIndex += 1
@@ -184,7 +184,7 @@ Public Class NSValueTable
                 For Each colName As String In _colNames
                     Dim value As Object = _vt.GetValue(rowCur, colName)
                     Dim width As Integer = GetWidthForDebug(value)
-                    Dim colWidth As Integer = colWidths.GetString(colName)
+                    Dim colWidth As Integer = colWidths.GetInteger(colName)
                     colWidths.Put(colName, Math.Max(width, colWidth))
                 Next
             Next
@@ -200,14 +200,14 @@ Public Class NSValueTable
                 ' The row number column is 3 wide to match the "No." heading and the "+---+" rule.
                 AppendPadForDebug(sbR, rowCur & "", 3)
                 For Each colName As String In _colNames
-                    Dim width As Integer = colWidths.GetString(colName)
+                    Dim width As Integer = colWidths.GetInteger(colName)
                     sbR.Append("|")
                     AppendPadForDebug(sbR, _vt.GetValue(rowCur, colName), width)
                 Next
                 sbR.Append("|")
                 sbR.Append(vbCrLf)
             Next
-            aAppendHrForDebug(sbR, colWidths)
+            AppendHrForDebug(sbR, colWidths)
             sbR.Append(vbCrLf)
             Return sbR.ToString
         End Function
@@ -217,13 +217,10 @@ Public Class NSValueTable
         ''' are measured as their placeholders, 9 and 7.
         ''' </summary>
         Private Function GetWidthForDebug(ByVal value As Object) As Integer
-            value = ConvertStringForDebug(value)
-            Dim s As String = ConvertStringForDebug(value)
-            Dim r As Integer = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(s)
-            Return r
+            Return System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(ConvertStringForDebug(value))
         End Function
         Private Sub AppendHeaderForDebug(ByRef sbR As System.Text.StringBuilder, ByVal colWidths As NSMap)
-            aAppendHrForDebug(sbR, colWidths)
+            AppendHrForDebug(sbR, colWidths)
             sbR.Append(vbCrLf)
             sbR.Append("|No.|")
             For i As Integer = 0 To _colNames.Count - 1
@@ -233,7 +230,7 @@ Public Class NSValueTable
                 sbR.Append("|")
             Next
             sbR.Append(vbCrLf)
-            aAppendHrForDebug(sbR, colWidths)
+            AppendHrForDebug(sbR, colWidths)
             sbR.Append(vbCrLf)
         End Sub
         ''' <summary>
@@ -246,7 +243,7 @@ Public Class NSValueTable
                 sbR.Append(" ")
             Next
         End Sub
-        Private Sub aAppendHrForDebug(ByRef sbR As System.Text.StringBuilder, ByVal colWidths As NSMap)
+        Private Sub AppendHrForDebug(ByRef sbR As System.Text.StringBuilder, ByVal colWidths As NSMap)
             sbR.Append("+---+")
             For i As Integer = 0 To _colNames.Count - 1
                 Dim colName As String = _colNames(i)
@@ -275,9 +272,6 @@ Public Class NSValueTable
     ''' Builds the whole table text on each call, so the cost grows with rows times columns.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim sbR As New System.Text.StringBuilder
-        Dim ts As New ToStringSupport(Me)
-        sbR.Append(ts.GetDebugString)
-        Return sbR.ToString
+        Return New ToStringSupport(Me).GetDebugString
     End Function
 End Class
