@@ -6,8 +6,8 @@ Public Class RuleTests
         Assert.Equal("PNE2", PAUtils.ClassificationSNS(pne, Nothing))
         Assert.Equal("FC2", PAUtils.ClassificationSNS(fc2, Nothing))
         Assert.Equal("その他の形式のサイト", PAUtils.ClassificationSNS(pne.Replace("username", "user"), Nothing))
-        PAUtils.AlowAccessHtml(pne)
-        Dim e As PAException = Assert.Throws(Of PAException)(Sub() PAUtils.AlowAccessHtml("<meta name=""Robots"" content=""noindex,nofollow"">" & pne))
+        PAUtils.CheckAccessAllowed(pne)
+        Dim e As PAException = Assert.Throws(Of PAException)(Sub() PAUtils.CheckAccessAllowed("<meta name=""Robots"" content=""noindex,nofollow"">" & pne))
         Assert.StartsWith("不正な操作:", e.my_message)
     End Sub
 
@@ -40,7 +40,7 @@ Public Class RuleTests
             server.Start()
             Dim target As String = Path.Combine(w.Dir, "cut.jpg")
             Dim url As String = "http://127.0.0.1:" & CType(listener.LocalEndpoint, Net.IPEndPoint).Port & "/img.php"
-            Assert.Throws(Of Net.WebException)(Sub() PAUtils.HttpGet_ImgStoreAtOnece(url, New Net.CookieContainer, target, "画像", w.Form()))
+            Assert.Throws(Of Net.WebException)(Sub() PAUtils.HttpGet_ImgStoreOnce(url, New Net.CookieContainer, target, "画像", w.Form()))
             Assert.False(File.Exists(target))
             listener.Stop()
         End Using

@@ -3,7 +3,7 @@ Imports zenviTor
 
 ''' <summary>
 ''' Finds the months that have diary entries and selects the last month in the list through
-''' DLDiary.SeletYMComb.
+''' DLDiary.SelectYMComb.
 ''' </summary>
 Public Class CheckDiary : Inherits PAAction
 
@@ -51,7 +51,7 @@ Public Class CheckDiary : Inherits PAAction
             Dim sely As String = NSUtils.PickoutText(month_select_html_last, "year=([0-9]{4})")
             Dim selm As String = NSUtils.PickoutText(month_select_html_last, "month=([0-9]+)")
 
-            DLDiary.SeletYMComb(sely, selm, form)
+            DLDiary.SelectYMComb(sely, selm, form)
         End If
 
 

@@ -73,7 +73,7 @@ Public Class CheckMsg : Inherits PAAction
         End If
         ' Nothing is selected when neither box yielded a month.
         If y <> 9999 And m <> 99 Then
-            DLMsg.SeletTYMComb(y, m, form)
+            DLMsg.SelectYMComb(y, m, form)
         End If
 
     End Sub

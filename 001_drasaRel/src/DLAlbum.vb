@@ -107,7 +107,7 @@ Public Class DLAlbum : Inherits PAAction
                         Throw New PAException("TYPE_INVALIDATE_FORMAT", "アルバムID=" & it_album & "の表紙画像" & sfile_base_name_go)
                     End If
                     Dim img_go As String = PACfg.UrlBase & "img.php?filename=" & sfile_base_name_go & "&m=pc"
-                    PAUtils.HttpGet_ImgStoreAtOnece(img_go, ck, PACfg.PathAlbumWork & sfile_base_name_go, _
+                    PAUtils.HttpGet_ImgStoreOnce(img_go, ck, PACfg.PathAlbumWork & sfile_base_name_go, _
                                                     "アルバムID=" & it_album & "の表紙画像" & sfile_base_name_go, form)
                     collect_hrefs.Add(sfile_base_name_go)
                 End If
@@ -139,7 +139,7 @@ Public Class DLAlbum : Inherits PAAction
                             Throw New PAException("TYPE_INVALIDATE_FORMAT", "アルバム写真ページ ID=" & it_id & "の画像 " & sfile_image_base_name)
                         End If
                         Dim img_go As String = PACfg.UrlBase & "img.php?filename=" & sfile_image_base_name & "&m=pc"
-                        PAUtils.HttpGet_ImgStoreAtOnece(img_go, ck, PACfg.PathAlbumWork & sfile_image_base_name, _
+                        PAUtils.HttpGet_ImgStoreOnce(img_go, ck, PACfg.PathAlbumWork & sfile_image_base_name, _
                                                         "アルバム写真ページ ID=" & it_id & "の画像 " & sfile_image_base_name, form)
                         collect_hrefs.Add(sfile_image_base_name)
 

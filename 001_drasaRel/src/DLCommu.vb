@@ -70,7 +70,7 @@ Public Class DLCommu
         ' An empty name (no photo) or a name that would resolve outside the work directory is not
         ' downloaded.
         If commu_pict_name <> "" AndAlso IsUnderDir(PACfg.PathCommuWork, commu_pict_name) Then
-            PAUtils.HttpGet_ImgStoreAtOnece(PACfg.UrlBase() & "img.php?filename=" & commu_pict_name & "&m=pc", cc, PACfg.PathCommuWork & commu_pict_name, "コミュニティ写真" & commu_pict_name, form)
+            PAUtils.HttpGet_ImgStoreOnce(PACfg.UrlBase() & "img.php?filename=" & commu_pict_name & "&m=pc", cc, PACfg.PathCommuWork & commu_pict_name, "コミュニティ写真" & commu_pict_name, form)
         End If
 
         'トピックIDのリストを取得＆中断状態から復帰
@@ -215,7 +215,7 @@ Public Class DLCommu
                             Continue For
                         End If
                         Dim com_photo_url As String = PACfg.UrlBase() & "img.php?filename=" & cp & "&m=pc"
-                        PAUtils.HttpGet_ImgStoreAtOnece(com_photo_url, cc, PACfg.PathCommuWork & cp, "トピックID=" & t_id & "(" & t_page_idx & "ページ目)の画像" & cp, form)
+                        PAUtils.HttpGet_ImgStoreOnce(com_photo_url, cc, PACfg.PathCommuWork & cp, "トピックID=" & t_id & "(" & t_page_idx & "ページ目)の画像" & cp, form)
                         t_url_list.Add(cp)
                     Next
                 Next

@@ -60,7 +60,7 @@ Public Class DLDiary
                     Exit While
                 End If
                 ' Shows the month being processed in the start year and month boxes.
-                SeletYMComb(idx_y, idx_m, form)
+                SelectYMComb(idx_y, idx_m, form)
 
                 Dim d_list As List(Of String) = zenviTor.NSUtils.PickoutTexts(m_text, PACfg.GetExtensions("DLDiary.2", "<dl>(.*?)</dl>"))
 
@@ -130,7 +130,7 @@ Public Class DLDiary
                                     Continue For
                                 End If
                                 Dim diary_photo_url As String = PACfg.UrlBase() & "img.php?filename=" & cp & "&m=pc"
-                                PAUtils.HttpGet_ImgStoreAtOnece(diary_photo_url, cc, PACfg.PathDiaryWork & cp, log_pageinfo & "の日記" & d_id & "_" & d_page_idx & " 画像" & cp, form)
+                                PAUtils.HttpGet_ImgStoreOnce(diary_photo_url, cc, PACfg.PathDiaryWork & cp, log_pageinfo & "の日記" & d_id & "_" & d_page_idx & " 画像" & cp, form)
                                 diary_d_list_list.Add(cp)
                             Next
                         Next
@@ -175,7 +175,7 @@ Public Class DLDiary
     ''' Selects the item whose text equals the number. When nothing matches, the selection stays as
     ''' it was.
     ''' </summary>
-    Public Shared Sub SeletYMComb(ByVal year As Integer, ByVal month As Integer, ByRef form As PAForm)
+    Public Shared Sub SelectYMComb(ByVal year As Integer, ByVal month As Integer, ByRef form As PAForm)
         For i As Integer = 0 To form.ComboBox_start_year.Items.Count - 1
             If form.ComboBox_start_year.Items(i).ToString = Val(year) Then
                 form.ComboBox_start_year.SelectedIndex = i

@@ -100,7 +100,7 @@ Public Class DLMember
                 ' resolves outside it and is skipped.
                 If IsInsideFolder(PACfg.PathMemberWork(), Img) Then
                     Dim ImgUrl As String = PACfg.UrlBase() & "img.php?filename=" & Img & "&m=pc"
-                    PAUtils.HttpGet_ImgStoreAtOnece(ImgUrl, ic, PACfg.PathMemberWork() & Img, member_name & "さんのプロフィール写真" & Img, form)
+                    PAUtils.HttpGet_ImgStoreOnce(ImgUrl, ic, PACfg.PathMemberWork() & Img, member_name & "さんのプロフィール写真" & Img, form)
                     friend_id_list.Add(Img)
                 End If
             End If

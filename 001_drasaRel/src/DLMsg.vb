@@ -80,7 +80,7 @@ Public Class DLMsg
                     End If
 
                     ' Shows the month being processed in the start-month combo boxes.
-                    SeletTYMComb(year, month, form)
+                    SelectYMComb(year, month, form)
 
                     Dim center_html As String = NSUtils.PickoutMidWithoutEscape(msg_list_html, PACfg.GetExtensions("DLMsg.2.1", "<div id=""Center"">"), PACfg.GetExtensions("DLMsg.2.2", "</div><!-- Container -->"))
 
@@ -149,7 +149,7 @@ Public Class DLMsg
                                     Continue For
                                 End If
                                 Dim url_img As String = PACfg.UrlBase() & "img.php?filename=" & image_name & "&m=pc"
-                                PAUtils.HttpGet_ImgStoreAtOnece(url_img, ic, PACfg.PathMsgWork() & image_name, msg_title & "の画像" & image_name, form)
+                                PAUtils.HttpGet_ImgStoreOnce(url_img, ic, PACfg.PathMsgWork() & image_name, msg_title & "の画像" & image_name, form)
                                 url_dllist_file.Add(image_name)
                             Next
                         Next
@@ -200,7 +200,7 @@ Public Class DLMsg
     ''' Selects the combo entries whose text equals the given year and month; entries that match
     ''' nothing leave the selection unchanged.
     ''' </summary>
-    Public Shared Sub SeletTYMComb(year As Integer, month As Integer, ByRef form As PAForm)
+    Public Shared Sub SelectYMComb(year As Integer, month As Integer, ByRef form As PAForm)
         With form.ComboBoxStartMsgYear
             For i As Integer = 0 To .Items.Count - 1
                 If .Items.Item(i).ToString() = Val(year) Then

@@ -8,7 +8,7 @@ Imports zenviTor
 ''' until ChangeSettings has run.
 ''' </summary>
 Public Class PACfg
-    Private Const FILENAME_SETINGS = "settings.xml"
+    Private Const FILENAME_SETTINGS = "settings.xml"
     Private Shared _instance As PACfg = Nothing
     Private _cookie As System.Net.CookieContainer = Nothing
     Private _current_settings As PASettings = Nothing
@@ -118,7 +118,7 @@ Public Class PACfg
     ''' </summary>
     Public Shared Sub ChangeSettings(SnsId As String)
         Dim s_path As String = Path.Combine(PAUtils.PATH_APP_ROOT, SnsId)
-        s_path = Path.Combine(s_path, FILENAME_SETINGS)
+        s_path = Path.Combine(s_path, FILENAME_SETTINGS)
         If Not File.Exists(s_path) Then
             Throw New Exception("設定ファイルが見つかりません。")
         End If
@@ -165,7 +165,7 @@ Public Class PACfg
             'MYSNS.TVの場合の拡張情報初期化
             Dim fi As New DirectoryInfo(PACfg.PathExtensionsText)
             fi.Parent.Create()
-            PAUtils.destText(fi.FullName, "extensions_mysns.txt")
+            PAUtils.WriteResourceToFile(fi.FullName, "extensions_mysns.txt")
         End If
     End Sub
 
@@ -176,9 +176,9 @@ Public Class PACfg
     Public Class MyComparer
         Implements IComparer(Of NSKeyValue)
         Public Function Compare(x As NSKeyValue, y As NSKeyValue) As Integer Implements System.Collections.Generic.IComparer(Of NSKeyValue).Compare
-            Dim path_x As String = Path.Combine(Path.Combine(PAUtils.PATH_APP_ROOT, x.key), FILENAME_SETINGS)
+            Dim path_x As String = Path.Combine(Path.Combine(PAUtils.PATH_APP_ROOT, x.key), FILENAME_SETTINGS)
             Dim fi_x As New FileInfo(path_x)
-            Dim path_y As String = Path.Combine(Path.Combine(PAUtils.PATH_APP_ROOT, y.key), FILENAME_SETINGS)
+            Dim path_y As String = Path.Combine(Path.Combine(PAUtils.PATH_APP_ROOT, y.key), FILENAME_SETTINGS)
             Dim fi_y As New FileInfo(path_y)
             Return fi_y.LastWriteTime.CompareTo(fi_x.LastWriteTime)
         End Function
@@ -190,7 +190,7 @@ Public Class PACfg
     Public Function GetSnsIdUrlList() As List(Of NSKeyValue)
         Dim ret As New List(Of NSKeyValue)
         For Each di In New DirectoryInfo(PAUtils.PATH_APP_ROOT).GetDirectories()
-            Dim s_path As String = Path.Combine(di.FullName, FILENAME_SETINGS)
+            Dim s_path As String = Path.Combine(di.FullName, FILENAME_SETTINGS)
             If File.Exists(s_path) Then
                 Dim settings = ReadSettings(s_path)
                 If settings.SnsId <> di.Name Then
@@ -245,7 +245,7 @@ Public Class PACfg
     ''' </summary>
     Private Shared Sub SaveSettings(ByVal settings As PASettings)
         Dim s_path As String = Path.Combine(PAUtils.PATH_APP_ROOT, settings.SnsId)
-        s_path = Path.Combine(s_path, FILENAME_SETINGS)
+        s_path = Path.Combine(s_path, FILENAME_SETTINGS)
         Dim xmlSerial As New XmlSerializer(GetType(PASettings))
         Dim stWriter As New FileStream(s_path, FileMode.Create)
         xmlSerial.Serialize(stWriter, settings)

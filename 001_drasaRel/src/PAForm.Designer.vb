@@ -74,7 +74,7 @@ Partial Class PAForm
         Me.Panel4 = New System.Windows.Forms.Panel()
         Me.Panel5 = New System.Windows.Forms.Panel()
         Me.ComboBox_start_year = New System.Windows.Forms.ComboBox()
-        Me.Lable_start_year = New System.Windows.Forms.Label()
+        Me.Label_start_year = New System.Windows.Forms.Label()
         Me.ComboBox_start_month = New System.Windows.Forms.ComboBox()
         Me.Label_start_month = New System.Windows.Forms.Label()
         Me.ButtonDLDiary = New System.Windows.Forms.Button()
@@ -604,14 +604,14 @@ Partial Class PAForm
         Me.ComboBox_start_year.Size = New System.Drawing.Size(59, 21)
         Me.ComboBox_start_year.TabIndex = 12
         '
-        'Lable_start_year
+        'Label_start_year
         '
-        Me.Lable_start_year.AutoSize = True
-        Me.Lable_start_year.Location = New System.Drawing.Point(207, 304)
-        Me.Lable_start_year.Name = "Lable_start_year"
-        Me.Lable_start_year.Size = New System.Drawing.Size(17, 12)
-        Me.Lable_start_year.TabIndex = 6
-        Me.Lable_start_year.Text = "年"
+        Me.Label_start_year.AutoSize = True
+        Me.Label_start_year.Location = New System.Drawing.Point(207, 304)
+        Me.Label_start_year.Name = "Label_start_year"
+        Me.Label_start_year.Size = New System.Drawing.Size(17, 12)
+        Me.Label_start_year.TabIndex = 6
+        Me.Label_start_year.Text = "年"
         '
         'ComboBox_start_month
         '
@@ -887,7 +887,7 @@ Partial Class PAForm
         Me.Controls.Add(Me.LinkLabelDiary)
         Me.Controls.Add(Me.Panel5)
         Me.Controls.Add(Me.Panel4)
-        Me.Controls.Add(Me.Lable_start_year)
+        Me.Controls.Add(Me.Label_start_year)
         Me.Controls.Add(Me.ComboBox_start_month)
         Me.Controls.Add(Me.ComboBox_start_year)
         Me.Controls.Add(Me.Label_start_month)
@@ -996,7 +996,7 @@ Partial Class PAForm
     Friend WithEvents Panel4 As System.Windows.Forms.Panel
     Friend WithEvents Panel5 As System.Windows.Forms.Panel
     Friend WithEvents ComboBox_start_year As System.Windows.Forms.ComboBox
-    Friend WithEvents Lable_start_year As System.Windows.Forms.Label
+    Friend WithEvents Label_start_year As System.Windows.Forms.Label
     Friend WithEvents ComboBox_start_month As System.Windows.Forms.ComboBox
     Friend WithEvents Label_start_month As System.Windows.Forms.Label
     Friend WithEvents ButtonDLDiary As System.Windows.Forms.Button

@@ -59,7 +59,7 @@ Public Class PAForm
     '* --------------------------
     '* 終了処理
     '* --------------------------
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub PAForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If PACfg.existCurrentSettings() Then
             UIToSettingsAndSave()
@@ -204,7 +204,7 @@ Public Class PAForm
         End If
     End Sub
 
-    Private Sub ComboBoxBaseUrl_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ComboBoxSns.SelectedIndexChanged
+    Private Sub ComboBoxSns_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ComboBoxSns.SelectedIndexChanged
         ActionInvoker(Me, SNSSelAction.getActionId())
     End Sub
 
@@ -246,7 +246,7 @@ Public Class PAForm
     '* --------------------------
     '* 日記ダウンロード
     '* --------------------------
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonCheckDiary.Click
+    Private Sub ButtonCheckDiary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonCheckDiary.Click
         ActionInvoker(Me, CheckDiary.getActionId())
     End Sub
 

@@ -2,19 +2,19 @@ Imports System.IO
 Imports zenviTor
 
 ''' <summary>
-''' Call order is PrepareRebuild, then executeRebuild for each page, then flash. The lists are
+''' Call order is PrepareRebuild, then executeRebuild for each page, then Flush. The lists are
 ''' Nothing outside that span, so the others throw if called first.
 ''' </summary>
 Public Class PALocalFileManager
     Private Shared localPathList As List(Of String) = Nothing
-    Private Shared accessUrlLIst As List(Of String) = Nothing
+    Private Shared accessUrlList As List(Of String) = Nothing
 
     Public Shared Sub PrepareRebuild()
         'LOCAL_IMAGE_FILE登録の準備。
         '(REBUILDとまとめない理由は、上記登録の前にバイナリ出力の必要なステップを進めているため。
         '後にまとめて出力すると全体の進捗が分かり難い。)
         localPathList = New List(Of String)
-        accessUrlLIst = New List(Of String)
+        accessUrlList = New List(Of String)
     End Sub
     ''' <summary>
     ''' Both the site-absolute "skin/" URL and "./skin/" become "../localfile/skin/". For example,
@@ -47,7 +47,7 @@ Public Class PALocalFileManager
                 ' first URL seen for it.
                 If Not localPathList.Contains(lpath) Then
                     localPathList.Add(lpath)
-                    accessUrlLIst.Add(src)
+                    accessUrlList.Add(src)
                 End If
             End If
         Next
@@ -55,7 +55,7 @@ Public Class PALocalFileManager
     ''' <summary>
     ''' The first pass counts only files not yet on disk, which gives the progress total.
     ''' </summary>
-    Public Shared Sub flash(ByRef myForm As PAForm)
+    Public Shared Sub Flush(ByRef myForm As PAForm)
         ' Uses a new, empty container rather than the session cookie from PACfg.
         Dim cookie As New System.Net.CookieContainer()
         Dim existCount As Integer = 0
@@ -63,14 +63,14 @@ Public Class PALocalFileManager
         Dim localRoot As String = New DirectoryInfo(Path.Combine(PACfg.PathSnsRoot(), "localfile")).FullName & Path.DirectorySeparatorChar
         For idx As Integer = 0 To localPathList.Count - 1
             Dim lpath As String = localPathList(idx)
-            Dim url As String = accessUrlLIst(idx)
+            Dim url As String = accessUrlList(idx)
             If Not File.Exists(lpath) Then
                 existCount = existCount + 1
             End If
         Next
         For idx As Integer = 0 To localPathList.Count - 1
             Dim lpath As String = localPathList(idx)
-            Dim url As String = accessUrlLIst(idx)
+            Dim url As String = accessUrlList(idx)
             If Not File.Exists(lpath) Then
                 If url.StartsWith("./") Then
                     url = PACfg.UrlBase + url
@@ -84,7 +84,7 @@ Public Class PALocalFileManager
                     NSUtils.MkDirAll(fileinfo.DirectoryName)
                     doneCount = doneCount + 1
                     Dim msg As String = "再構成後のHTMLに含まれた画像 " + doneCount.ToString + "個目/" + existCount.ToString + vbNewLine + lpath
-                    PAUtils.HttpGet_ImgStoreAtOnece(url, cookie, lpath, msg, myForm)
+                    PAUtils.HttpGet_ImgStoreOnce(url, cookie, lpath, msg, myForm)
                 Catch ex As Exception
                     'エラーの場合
                     PAUtils.WriteAddTextPA(PAUtils.PATH_Log, "[WARNING ] " + DateTime.Now.ToString + " " + ex.Message + " URL" + url + " LocalPath" + lpath + vbNewLine)
@@ -93,6 +93,6 @@ Public Class PALocalFileManager
         Next
         '後処理
         localPathList = Nothing
-        accessUrlLIst = Nothing
+        accessUrlList = Nothing
     End Sub
 End Class

@@ -1,14 +1,14 @@
 Imports zenviTor
 
 Public Class PATplManager
-    Private Shared tpl_cash As New Hashtable
+    Private Shared tpl_cache As New Hashtable
 
     ''' <summary>
     ''' A name holding "/" selects the block of the parent template between {[child--]} and
     ''' {[--child]}. The parent is cached too, so each resource is read once per run.
     ''' </summary>
     Public Overloads Shared Function GetTpl(ByVal resource_name As String) As String
-        Dim tpl As String = tpl_cash.Item(resource_name)
+        Dim tpl As String = tpl_cache.Item(resource_name)
         If tpl Is Nothing Then
             If resource_name.Contains("/") Then
                 Dim resource_name_Parent As String = NSUtils.PickoutBefore(resource_name, "/")
@@ -20,7 +20,7 @@ Public Class PATplManager
                 tpl = PAUtils.ReadResource(resource_name)
             End If
 
-            tpl_cash.Add(resource_name, tpl)
+            tpl_cache.Add(resource_name, tpl)
         End If
 
         Return tpl

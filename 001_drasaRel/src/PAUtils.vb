@@ -62,7 +62,7 @@ Public Class PAUtils
     ''' <summary>
     ''' An existing file is never requested again, so a rerun only fetches missing images.
     ''' </summary>
-    Public Shared Sub HttpGet_ImgStoreAtOnece(ByVal url As String, ByRef cookie As CookieContainer, ByVal path As String, ByVal message As String, ByRef form As PAForm)
+    Public Shared Sub HttpGet_ImgStoreOnce(ByVal url As String, ByRef cookie As CookieContainer, ByVal path As String, ByVal message As String, ByRef form As PAForm)
         If Not File.Exists(path) Then
             HttpGet_ImgStore(url, cookie, path, message, form)
         End If
@@ -143,7 +143,7 @@ Public Class PAUtils
     ''' Exact, case-sensitive substring match; a different attribute order, spacing or case is not
     ''' detected.
     ''' </summary>
-    Friend Shared Sub AlowAccessHtml(ByVal html As String)
+    Friend Shared Sub CheckAccessAllowed(ByVal html As String)
         If html.Contains(NOROBOT_KEYWORD) Then
             Throw New PAException("TYPE_INVALIDATE_OPERATION", "このサイトは[<meta name=""Robots"" content=""noindex,nofollow"">]が指定されています。自動アクセスを拒否するSNSと判断します。")
         End If
@@ -302,14 +302,14 @@ Public Class PAUtils
         Return PACfg.GetExtensions("PAUtils.2", "年齢,誕生日,性別,血液型,現住所,出身地,自己紹介").Split(","c)
     End Function
 
-    Public Shared Sub destText(ByVal file_path As String, ByVal resource_name As String)
+    Public Shared Sub WriteResourceToFile(ByVal file_path As String, ByVal resource_name As String)
         WriteTextPA(file_path, ReadResource(resource_name))
     End Sub
 
     'リンク情報の解析
     'imgリスト,userリスト
 
-    Public Shared Function GetImgIdListFromPhotUL(ByVal text As String) As List(Of String)
+    Public Shared Function GetImgIdListFromPhotoUL(ByVal text As String) As List(Of String)
         Dim imgIdList As New List(Of String)
 
         Dim ulList As List(Of String) = NSUtils.PickoutTexts(text, "<ul class=""photo"">(.*?)</ul>")
@@ -341,14 +341,14 @@ Public Class PAUtils
     End Function
 
     '-------  obs-----
-    Public Shared Function NicknameWithLink(ByRef nicknameWithLinkCash As NSMap, ByVal nickname As String, ByVal member_id As String) As String
-        If IsNothing(nicknameWithLinkCash) Then
-            nicknameWithLinkCash = New NSMap
+    Public Shared Function NicknameWithLink(ByRef nicknameWithLinkCache As NSMap, ByVal nickname As String, ByVal member_id As String) As String
+        If IsNothing(nicknameWithLinkCache) Then
+            nicknameWithLinkCache = New NSMap
             If Directory.Exists(PACfg.PathMemberWork()) Then
                 For Each mpath As String In Directory.GetFiles(PACfg.PathMemberWork())
                     Dim fileName As String = New FileInfo(mpath).Name
                     If fileName.StartsWith("m_prof_") AndAlso fileName.EndsWith(".html") Then
-                        nicknameWithLinkCash.Put(fileName, fileName)
+                        nicknameWithLinkCache.Put(fileName, fileName)
                     End If
                 Next
             End If
@@ -356,7 +356,7 @@ Public Class PAUtils
 
         ' The key is a file name; member 42 gives "m_prof_42.html". Only members whose profile
         ' page was saved get a link.
-        If nicknameWithLinkCash.ContainsKey("m_prof_" & member_id & ".html") Then
+        If nicknameWithLinkCache.ContainsKey("m_prof_" & member_id & ".html") Then
             Dim str As String = "<a href='../member_work/f_m_" & member_id & ".html'>" & nickname & "</a>"
             Return str
         Else

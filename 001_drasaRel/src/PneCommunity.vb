@@ -13,8 +13,8 @@ Public Class PneCommunity
     Public topics As List(Of PneTopic) = New List(Of PneTopic)
 
     Public Sub SortTopics()
-        ' Sorts topics by newest last_update first, per PneTopic.Comparere.
-        topics.Sort(New PneTopic.Comparere())
+        ' Sorts topics by newest last_update first, per PneTopic.Comparer.
+        topics.Sort(New PneTopic.Comparer())
     End Sub
 
     Public Shared Function IsCommuTopFormat(ByVal text As String, ByVal commu_id As String) As Boolean

@@ -55,7 +55,7 @@ Public Class PneDiary
         Public text As String = ""
         Public img_file_names As List(Of String) = New List(Of String)
 
-        Public Class Comparere
+        Public Class Comparer
             Implements IComparer(Of Comment)
 
             Function Compare(x As Comment, y As Comment) As Integer Implements IComparer(Of Comment).Compare

@@ -26,7 +26,7 @@ Public Class PneTopic
         Return "f_topic_" & topic_id & ".html"
     End Function
 
-    Public Class Comparere
+    Public Class Comparer
         Implements IComparer(Of PneTopic)
 
         Public Function Compare(x As PneTopic, y As PneTopic) As Integer Implements IComparer(Of PneTopic).Compare
@@ -49,7 +49,7 @@ Public Class PneTopicComment
     Public tc_img_ids As List(Of String) = New List(Of String)
     Public tc_text As String
 
-    Public Class Comparere
+    Public Class Comparer
         Implements IComparer(Of PneTopicComment)
 
         Public Function Compare(x As PneTopicComment, y As PneTopicComment) As Integer Implements IComparer(Of PneTopicComment).Compare

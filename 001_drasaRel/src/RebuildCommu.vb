@@ -206,7 +206,7 @@ Public Class RebuildCommu
                 topic_y.user_name = NSUtils.PickoutText(s3, "target_c_member_id=[0-9]*?"">(.*?)</a>")
             End If
 
-            topic_y.img_ids = PAUtils.GetImgIdListFromPhotUL(comment_s1)
+            topic_y.img_ids = PAUtils.GetImgIdListFromPhotoUL(comment_s1)
             topic_y.text = NSUtils.PickoutText(comment_s1, "<p class=""text"">(.*?)</p>")
 
             ' トピック書き込みリストを作成
@@ -262,13 +262,13 @@ Public Class RebuildCommu
                     comment_y.tc_user_name = NSUtils.PickoutText(s2, "target_c_member_id=[0-9]*?"">(.*?)</a>")
                 End If
 
-                comment_y.tc_img_ids = PAUtils.GetImgIdListFromPhotUL(s4)
+                comment_y.tc_img_ids = PAUtils.GetImgIdListFromPhotoUL(s4)
                 comment_y.tc_text = NSUtils.PickoutText(s4, "<p class=""text"">(.*?)</p>\n</div>\n")
 
             Next
 
             ' Comments are sorted once, after every comment of this file has been added.
-            topic_y.comments.Sort(New PneTopicComment.Comparere)
+            topic_y.comments.Sort(New PneTopicComment.Comparer)
 
         Next
 
@@ -354,9 +354,9 @@ Public Class RebuildCommu
                 End If
             Next
 
-            ' A community's topics are sorted with PneTopic.Comparere before the topic list is
+            ' A community's topics are sorted with PneTopic.Comparer before the topic list is
             ' built.
-            commu_y.topics.Sort(New PneTopic.Comparere)
+            commu_y.topics.Sort(New PneTopic.Comparer)
 
         Next
 

@@ -9,7 +9,7 @@ Public Class RebuildDiary : Inherits PAAction
     Shared TPL_DIARY_LIST As String = "<li>{[連番]}<a href=""{[ファイル名]}"">{[タイトル]}</a></li>"
 
 
-    Shared nicknameWithLinkCash As NSMap = Nothing
+    Shared nicknameWithLinkCache As NSMap = Nothing
 
 
     Public Shared Function getActionId() As String
@@ -179,7 +179,7 @@ Public Class RebuildDiary : Inherits PAAction
                     NSSw.s("")
                     Dim memberName As String = PARegex.diaryCommentMemberName(mi)
                     NSSw.s("")
-                    co.user_name = PAUtils.NicknameWithLink(nicknameWithLinkCash, memberName, memberId)
+                    co.user_name = PAUtils.NicknameWithLink(nicknameWithLinkCache, memberName, memberId)
                     NSSw.s("RD.2.2")
                     If GetExtensions("RebuildDiary.19", "FALSE") = "FALSE" Then
                         Dim x_dt As String = PickoutText(x_co, "<dt>(.*?)<br /><input")
@@ -212,7 +212,7 @@ Public Class RebuildDiary : Inherits PAAction
                     NSSw.p("RD.4")
                 Next
 
-                pneDy.comments.Sort(New PneDiary.Comment.Comparere())
+                pneDy.comments.Sort(New PneDiary.Comment.Comparer())
 
             End If
 
@@ -334,7 +334,7 @@ Public Class RebuildDiary : Inherits PAAction
 
         Next
 
-        nicknameWithLinkCash = Nothing
+        nicknameWithLinkCache = Nothing
 
     End Sub
 

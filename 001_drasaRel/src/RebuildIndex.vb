@@ -65,15 +65,15 @@ Public Class RebuildIndex : Inherits PAAction
         html = html.Replace("{[SNS名]}", PACfg.SnsName())
         html = html.Replace("{[CSS_NAME]}", PACfg.CssName())
 
-        html = FullupFileList(html, PACfg.PathDiaryWork(), "diary_work", "FILE_LIST_DIARY", "日記", form)
-        html = FullupFileList(html, PACfg.PathCommuWork(), "commu_work", "FILE_LIST_COMMU", "コミュニティ", form)
-        html = FullupFileList(html, PACfg.PathMsgWork(), "msg_work", "FILE_LIST_MSG", "メッセージ", form)
-        html = FullupFileList(html, PACfg.PathAlbumWork(), "album_work", "FILE_LIST_ALBUM", "アルバム", form)
-        html = FullupFileList(html, PACfg.PathMemberWork(), "member_work", "FILE_LIST_MEMBER", "メンバー", form)
+        html = FillFileList(html, PACfg.PathDiaryWork(), "diary_work", "FILE_LIST_DIARY", "日記", form)
+        html = FillFileList(html, PACfg.PathCommuWork(), "commu_work", "FILE_LIST_COMMU", "コミュニティ", form)
+        html = FillFileList(html, PACfg.PathMsgWork(), "msg_work", "FILE_LIST_MSG", "メッセージ", form)
+        html = FillFileList(html, PACfg.PathAlbumWork(), "album_work", "FILE_LIST_ALBUM", "アルバム", form)
+        html = FillFileList(html, PACfg.PathMemberWork(), "member_work", "FILE_LIST_MEMBER", "メンバー", form)
 
         If m.GetBoolean("doDLLocalFile") Then
             '   ローカル用ファイル構成整備
-            PALocalFileManager.flash(form)
+            PALocalFileManager.Flush(form)
         End If
 
         Dim file As String = New IO.FileInfo(IO.Path.Combine(PACfg.PathSnsRoot(), "index.html")).FullName
@@ -105,9 +105,9 @@ Public Class RebuildIndex : Inherits PAAction
         Dim pathjs_napa As String = IO.Path.Combine(PACfg.PathJsDir, "drasaRel.js")
         Dim pathjs_pne As String = IO.Path.Combine(PACfg.PathJsDir, "pne.js")
 
-        PAUtils.destText(pathjs_jq, "js.jQuery.js")
-        PAUtils.destText(pathjs_napa, "js.drasaRel.js")
-        PAUtils.destText(pathjs_pne, "js.pne.js")
+        PAUtils.WriteResourceToFile(pathjs_jq, "js.jQuery.js")
+        PAUtils.WriteResourceToFile(pathjs_napa, "js.drasaRel.js")
+        PAUtils.WriteResourceToFile(pathjs_pne, "js.pne.js")
 
         If IO.Directory.Exists(PACfg.PathDiaryWork()) Then
             Dim pathcmd As String = IO.Path.Combine(PACfg.PathDiaryWork(), "cmd")
@@ -119,15 +119,15 @@ Public Class RebuildIndex : Inherits PAAction
             Dim pathopenpne_pc_page_fh_album As String = IO.Path.Combine(pathopenpne, "pc_page_fh_album.js")
             Dim pathopenpne_pc_page_fh_album_image_show As String = IO.Path.Combine(pathopenpne, "pc_page_fh_album_image_show.js")
 
-            PAUtils.destText(pathcmd_youtube, "diary.cmd.www.youtube.com.js")
-            PAUtils.destText(pathopenpne_pc_page_fh_album, "diary.cmd.openpne.pc_page_fh_album.js")
-            PAUtils.destText(pathopenpne_pc_page_fh_album_image_show, "diary.cmd.openpne.pc_page_fh_album_image_show.js")
+            PAUtils.WriteResourceToFile(pathcmd_youtube, "diary.cmd.www.youtube.com.js")
+            PAUtils.WriteResourceToFile(pathopenpne_pc_page_fh_album, "diary.cmd.openpne.pc_page_fh_album.js")
+            PAUtils.WriteResourceToFile(pathopenpne_pc_page_fh_album_image_show, "diary.cmd.openpne.pc_page_fh_album_image_show.js")
 
         End If
 
     End Sub
 
-    Private Shared Function FullupFileList(ByVal html As String, ByVal path_work As String, ByVal dir_name As String, ByVal inner_tpl_name As String, ByVal label As String, ByRef form As PAForm) As String
+    Private Shared Function FillFileList(ByVal html As String, ByVal path_work As String, ByVal dir_name As String, ByVal inner_tpl_name As String, ByVal label As String, ByRef form As PAForm) As String
         If IO.Directory.Exists(path_work) Then
             Dim files As New List(Of String)
             For Each f As String In IO.Directory.GetFiles(path_work)

@@ -9,7 +9,7 @@ Public Class RebuildMember : Inherits PAAction
 	''' Shared across runs and passed to NicknameWithLink for every friend row. Reset to Nothing
 	''' only at the end of a run that completes, so a run that throws leaves it set.
 	''' </summary>
-	Private Shared nicknameWithLinkCash As NSMap = Nothing
+	Private Shared nicknameWithLinkCache As NSMap = Nothing
 
 	Public Shared Function getActionId() As String
 		Return GetType(RebuildMember).FullName
@@ -196,7 +196,7 @@ Public Class RebuildMember : Inherits PAAction
 			Dim html_friendIntro As New StringBuilder
 			For Each fi As PneMember.FriendIntro In member.FriendIntroList
 				Dim row As String = PATplManager.GetTpl("tpl_member.txt/FriendIntro")
-				row = row.Replace("{[FriendIntro.FriendID_Nickname]}", PAUtils.NicknameWithLink(nicknameWithLinkCash, fi.FriendMember.Nickname, fi.FriendMember.MemberId))
+				row = row.Replace("{[FriendIntro.FriendID_Nickname]}", PAUtils.NicknameWithLink(nicknameWithLinkCache, fi.FriendMember.Nickname, fi.FriendMember.MemberId))
 				row = row.Replace("{[FriendIntro.Intro]}", fi.Intro)
 				html_friendIntro.Append(row)
 			Next
@@ -217,7 +217,7 @@ Public Class RebuildMember : Inherits PAAction
 		' For example, 3 members gives "<CountMyIntro>3</CountMyIntro>", with no XML declaration.
 		Dim xml As String = "<CountMyIntro>" & CStr(cntMyIntro) & "</CountMyIntro>"
 		PAUtils.WriteTextPA(Path.Combine(PACfg.PathMemberWork(), "member.xml"), xml)
-		nicknameWithLinkCash = Nothing
+		nicknameWithLinkCache = Nothing
 	End Sub
 
 

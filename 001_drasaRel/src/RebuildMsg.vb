@@ -114,7 +114,7 @@ Public Class RebuildMsg : Inherits PAAction
 			pneMsg.next_id = PickoutText(next_html, PACfg.GetExtensions("RebuildMsg.20", "message_id=([0-9]*?)&amp;"))
 
 			' 本文に貼付けられた画像一覧を取得
-			pneMsg.img_ids = PAUtils.GetImgIdListFromPhotUL(msg_center_html)
+			pneMsg.img_ids = PAUtils.GetImgIdListFromPhotoUL(msg_center_html)
 		Next
 
 		' ソート処理

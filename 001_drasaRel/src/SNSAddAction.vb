@@ -53,7 +53,7 @@ Public Class SNSAddAction
             Throw New PAException("TYPE_INVALIDATE_FORMAT", "URL " & snsurl)
         End If
 
-        PAUtils.AlowAccessHtml(html_response)
+        PAUtils.CheckAccessAllowed(html_response)
 
         '★ 作業空間があるか)
         Dim newPath As String = IO.Path.Combine(PAUtils.PATH_APP_ROOT, sns_id)

@@ -49,7 +49,7 @@ Public Class SNSLoginAction
             Throw New PAException("TYPE_INVALIDATE_OPERATION", "記録されているSNSと型式が異なります。：" & sns_type)
         End If
 
-        PAUtils.AlowAccessHtml(resopns_sns)
+        PAUtils.CheckAccessAllowed(resopns_sns)
 
         '★ ID/PSWD有)
         If String.IsNullOrWhiteSpace(form.TextBoxUserName.Text) OrElse String.IsNullOrWhiteSpace(form.TextBoxPassword.Text) Then
@@ -76,7 +76,7 @@ Public Class SNSLoginAction
         Dim loginretry As New NSMap
         responce = PAUtils.HttpPost(loginurl, logincon, cookcon, "ログイン", form, loginretry)
 
-        PAUtils.AlowAccessHtml(responce)
+        PAUtils.CheckAccessAllowed(responce)
 
         ' Login counts as successful only when the response holds the logout marker.
         oklogin = PACfg.GetExtensions("SNSLoginAction.oklogin", "a=do_inc_page_header_logout")
