@@ -31,8 +31,6 @@ Public Class RebuildCommu
     End Function
 
     Public Overrides Sub executeMain(ByRef form As PAForm)
-        Dim s1 As String
-
         Dim topic_list As List(Of PneTopic)
         Dim commu_list As List(Of PneCommunity)
 
@@ -55,11 +53,10 @@ Public Class RebuildCommu
             Return
         End If
 
-        s1 = 0
         form.ProgressBar.Minimum = 0
         ' ExportCommuAndTopic resets these bounds per community before it uses them.
         form.ProgressBar.Maximum = topic_list.Count
-        ExportCommuAndTopic(commu_list, s1, form)
+        ExportCommuAndTopic(commu_list, 0, form)
 
     End Sub
 
@@ -69,31 +66,35 @@ Public Class RebuildCommu
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Shared Function ReadTopic(ByRef form As PAForm) As List(Of PneTopic)
-        Dim ss As String()
+        Dim files As String()
         Dim count As Integer
-        Dim e_fi As FileInfo
-        Dim ai As Integer
+        Dim topic_fi As FileInfo
+        Dim comment_idx As Integer
 
         Dim topic_y As PneTopic
         Dim topic_list As New List(Of PneTopic)
-        Dim topic_s As String
-        Dim comment_s As String
-        Dim comment_s1 As String
+        Dim center_html As String
+        Dim topic_file_html As String
+        Dim topic_head As String
         Dim comment_list As List(Of String)
-        Dim s1 As String
-        Dim s2 As String
-        Dim s3 As String
-        Dim s4 As String
-        Dim ai1 As Integer
+        Dim file_path As String
+        Dim comment_dt As String
+        Dim id_text As String
+        Dim link_line As String
+        Dim topic_dt As String
+        Dim author_html As String
+        Dim name_block As String
+        Dim comment_html As String
+        Dim topic_id As Integer
         Dim comment_y As PneTopicComment
 
-        ss = Directory.GetFiles(PACfg.PathCommuWork)
+        files = Directory.GetFiles(PACfg.PathCommuWork)
         count = 0
 
         form.ProgressBar.Minimum = 0
-        form.ProgressBar.Maximum = ss.Count
+        form.ProgressBar.Maximum = files.Count
 
-        For Each s1 In ss
+        For Each file_path In files
 
             NSSw.f()
 
@@ -102,42 +103,40 @@ Public Class RebuildCommu
             ' at the full file count.
             form.ProgressBar.Value = count
 
-            e_fi = New FileInfo(s1)
+            topic_fi = New FileInfo(file_path)
             ' Only .html files whose names start with topic_ are parsed. Other files are skipped
             ' without a message.
-            If (e_fi.Extension <> ".html") Then
+            If (topic_fi.Extension <> ".html") Then
                 Continue For
             End If
-            If (e_fi.Name.StartsWith("topic_") = False) Then
+            If (topic_fi.Name.StartsWith("topic_") = False) Then
                 Continue For
             End If
 
-            form.DisplayMessage("仮保存したコミュニティトピックファイルの読み込み中：" + s1)
+            form.DisplayMessage("仮保存したコミュニティトピックファイルの読み込み中：" + file_path)
 
             ' ファイル名をトピックID数値に変換
             ' 旧アルバムファイル名からも変換できるように次のようにしてある
             ' topic_663363932_20120429125125.html
             '        -> 663363932
-            s2 = e_fi.Name
-            s2 = s2.Replace(".html", "")
-            s2 = s2.Replace("topic_", "")
-            s2 = NSUtils.PickoutBefore(s2, "_")
+            id_text = topic_fi.Name
+            id_text = id_text.Replace(".html", "")
+            id_text = id_text.Replace("topic_", "")
+            id_text = NSUtils.PickoutBefore(id_text, "_")
             ' A non-numeric ID only skips this file. A page in the wrong format (checked below)
             ' aborts the whole read.
-            If (IsNumeric(s2) = False) Then
-                NSUtils.MsgInfo("次のファイルはトピックの形式ではありません。スキップします。" + e_fi.Name)
+            If (IsNumeric(id_text) = False) Then
+                NSUtils.MsgInfo("次のファイルはトピックの形式ではありません。スキップします。" + topic_fi.Name)
                 Continue For
             End If
             ' The ID must fit in an Integer. A digit string above Int32.MaxValue passes IsNumeric
             ' but overflows on this conversion.
-            ai1 = Val(s2)
+            topic_id = Val(id_text)
 
-            ' s1 still holds the file path here. It is reused for comment dates inside the loop
-            ' below, so the path must come from e_fi after that point.
-            comment_s = PAUtils.ReadTextPA(s1)
+            topic_file_html = PAUtils.ReadTextPA(file_path)
 
-            If (PneTopic.IsTopicFormat(comment_s) = False) Then
-                NSUtils.MsgErr("次のファイルはトピックの形式ではありません。中断します。" + e_fi.Name)
+            If (PneTopic.IsTopicFormat(topic_file_html) = False) Then
+                NSUtils.MsgErr("次のファイルはトピックの形式ではありません。中断します。" + topic_fi.Name)
                 ' One malformed topic file stops all topic reading. The caller turns Nothing into
                 ' an empty list, so community pages are still regenerated, with empty topic lists.
                 Return Nothing
@@ -148,7 +147,7 @@ Public Class RebuildCommu
             ' An earlier file with the same topic ID is reused, so its fields are overwritten by
             ' this file rather than a second object being created.
             For Each s In topic_list
-                If (s.topic_id = ai1) Then
+                If (s.topic_id = topic_id) Then
                     topic_y = s
                     Exit For
                 End If
@@ -157,113 +156,113 @@ Public Class RebuildCommu
             ' なければトピックオブジェクト生成
             If (topic_y Is Nothing) Then
                 topic_y = New PneTopic
-                topic_y.topic_id = ai1
+                topic_y.topic_id = topic_id
 
                 ' リストに追加
                 topic_list.Add(topic_y)
             End If
 
             ' The community ID is the target_c_commu_id value taken from the page's link line.
-            s2 = NSUtils.PickoutText(comment_s, "<div class=""parts linkLine""><ul class=""moreInfo"">(.*?)</ul></div>")
-            s2 = NSUtils.PickoutText(s2, "target_c_commu_id=([0-9]*?)"">")
-            topic_y.commu_id = s2
+            link_line = NSUtils.PickoutText(topic_file_html, "<div class=""parts linkLine""><ul class=""moreInfo"">(.*?)</ul></div>")
+            link_line = NSUtils.PickoutText(link_line, "target_c_commu_id=([0-9]*?)"">")
+            topic_y.commu_id = link_line
 
             ' トピックタイトル他を生成
-            topic_s = NSUtils.PickoutText(comment_s, "<div id=""Center"">(.*?)</div><\!-- Center -->")
+            center_html = NSUtils.PickoutText(topic_file_html, "<div id=""Center"">(.*?)</div><\!-- Center -->")
             ' The header normally ends just before the edit button. When that button is absent,
             ' the text up to the closing </dd></dl> block is used instead.
-            comment_s1 = NSUtils.PickoutBefore(topic_s, "<li><input type=""submit"" class=""input_submit"" value=""　編　集　"" /></li>")
+            topic_head = NSUtils.PickoutBefore(center_html, "<li><input type=""submit"" class=""input_submit"" value=""　編　集　"" /></li>")
 
-            If (comment_s1 = "") Then
+            If (topic_head = "") Then
                 Debug.Print("PickoutBeforeにて「キーワード不正」は想定済み")
-                comment_s1 = NSUtils.PickoutText(topic_s, "(.*?)</dd>\n</dl>\n</div></div>")
+                topic_head = NSUtils.PickoutText(center_html, "(.*?)</dd>\n</dl>\n</div></div>")
             End If
-            If (comment_s1 = "") Then ' それでもダメなら仕方なし・・
+            If (topic_head = "") Then ' それでもダメなら仕方なし・・
                 Throw New ApplicationException("トピヘッダが取得できない")
             End If
 
-            topic_y.topic_id = ai1
-            topic_y.topic_title = NSUtils.PickoutText(comment_s1, "<div class=""title"">\n<p>(.*?)</p>\n</div>\n<div class=""name"">")
+            topic_y.topic_id = topic_id
+            topic_y.topic_title = NSUtils.PickoutText(topic_head, "<div class=""title"">\n<p>(.*?)</p>\n</div>\n<div class=""name"">")
 
-            s2 = NSUtils.PickoutText(comment_s1, "<dt>(.*?)</dt>")
+            topic_dt = NSUtils.PickoutText(topic_head, "<dt>(.*?)</dt>")
             ' The topic date is read by fixed offsets: year 0-3, month 5-6, day 8-9, hour 17-18,
             ' minute 20-21. A missing or shorter <dt> (under 22 characters) throws
             ' ArgumentOutOfRangeException and stops the whole rebuild.
-            topic_y.yyyy = s2.Substring(0, 4)
-            topic_y.mon = s2.Substring(5, 2)
-            topic_y.dd = s2.Substring(8, 2)
-            topic_y.hh = s2.Substring(17, 2)
-            topic_y.min = s2.Substring(20, 2)
+            topic_y.yyyy = topic_dt.Substring(0, 4)
+            topic_y.mon = topic_dt.Substring(5, 2)
+            topic_y.dd = topic_dt.Substring(8, 2)
+            topic_y.hh = topic_dt.Substring(17, 2)
+            topic_y.min = topic_dt.Substring(20, 2)
             topic_y.last_update = topic_y.yyyy + "年" + topic_y.mon + "月" + topic_y.dd + "日" + topic_y.hh + "時" + topic_y.min + "分"
 
-            s3 = NSUtils.PickoutText(comment_s1, "<div class=""name"">\n<p>(.*?)</p>\n</div>")
+            name_block = NSUtils.PickoutText(topic_head, "<div class=""name"">\n<p>(.*?)</p>\n</div>")
             ' A topic header with no name block gets user_id 0 and an empty user name.
-            If (s3 = "") Then
+            If (name_block = "") Then
                 topic_y.user_id = 0
                 topic_y.user_name = ""
             Else
-                topic_y.user_id = NSUtils.PickoutText(s3, "target_c_member_id=([0-9]*?)"">").ToString
-                topic_y.user_name = NSUtils.PickoutText(s3, "target_c_member_id=[0-9]*?"">(.*?)</a>")
+                topic_y.user_id = NSUtils.PickoutText(name_block, "target_c_member_id=([0-9]*?)"">")
+                topic_y.user_name = NSUtils.PickoutText(name_block, "target_c_member_id=[0-9]*?"">(.*?)</a>")
             End If
 
-            topic_y.img_ids = PAUtils.GetImgIdListFromPhotoUL(comment_s1)
-            topic_y.text = NSUtils.PickoutText(comment_s1, "<p class=""text"">(.*?)</p>")
+            topic_y.img_ids = PAUtils.GetImgIdListFromPhotoUL(topic_head)
+            topic_y.text = NSUtils.PickoutText(topic_head, "<p class=""text"">(.*?)</p>")
 
             ' トピック書き込みリストを作成
-            comment_list = NSUtils.PickoutTexts(topic_s, "\n<dl>\n(.*?)\n</dl>")
+            comment_list = NSUtils.PickoutTexts(center_html, "\n<dl>\n(.*?)\n</dl>")
 
             ' 1つ目は本文なのでえんがちょ
-            For ai = 1 To comment_list.Count - 1
+            For comment_idx = 1 To comment_list.Count - 1
 
-                s4 = comment_list.Item(ai)
+                comment_html = comment_list.Item(comment_idx)
 
                 comment_y = New PneTopicComment
                 topic_y.comments.Add(comment_y)
 
-                comment_y.tc_seq = NSUtils.PickoutText(s4, "<p class=""heading""><strong>(.*?)</strong>")
+                comment_y.tc_seq = NSUtils.PickoutText(comment_html, "<p class=""heading""><strong>(.*?)</strong>")
 
-                s1 = NSUtils.PickoutText(s4, "<dt>(.*?)</dt>")
+                comment_dt = NSUtils.PickoutText(comment_html, "<dt>(.*?)</dt>")
                 ' Comment dates use a different layout from the topic header: year 0-3, month
                 ' 11-12, day 14-15, hour 23-24, minute 26-27. The <dt> text must be at least 28
                 ' characters long.
-                comment_y.tc_yyyy = s1.Substring(0, 4)
-                comment_y.tc_mon = s1.Substring(11, 2)
-                comment_y.tc_dd = s1.Substring(14, 2)
-                comment_y.tc_hh = s1.Substring(23, 2)
-                comment_y.tc_min = s1.Substring(26, 2)
+                comment_y.tc_yyyy = comment_dt.Substring(0, 4)
+                comment_y.tc_mon = comment_dt.Substring(11, 2)
+                comment_y.tc_dd = comment_dt.Substring(14, 2)
+                comment_y.tc_hh = comment_dt.Substring(23, 2)
+                comment_y.tc_min = comment_dt.Substring(26, 2)
 
-                Dim tt As String
-                tt = comment_y.tc_yyyy + "年" + comment_y.tc_mon + "月" + comment_y.tc_dd + "日" + comment_y.tc_hh + "時" + comment_y.tc_min + "分"
+                Dim comment_update As String
+                comment_update = comment_y.tc_yyyy + "年" + comment_y.tc_mon + "月" + comment_y.tc_dd + "日" + comment_y.tc_hh + "時" + comment_y.tc_min + "分"
 
                 ' 経験測だと最終書込が必ずしも一番下でないので.. 一応比較して再度比較して確実にしてやる
-                If (String.Compare(topic_y.last_update, tt) < 0) Then
-                    topic_y.last_update = tt
+                If (String.Compare(topic_y.last_update, comment_update) < 0) Then
+                    topic_y.last_update = comment_update
                 End If
 
-                s2 = NSUtils.PickoutText(s4, "<p class=""heading""><strong>" & comment_y.tc_seq & "</strong>:(.*?)</p>")
+                author_html = NSUtils.PickoutText(comment_html, "<p class=""heading""><strong>" & comment_y.tc_seq & "</strong>:(.*?)</p>")
                 ' Anything from the delete-confirm link onward is cut off, so only the author
                 ' markup remains.
-                If (s2.Contains("<a href=""./?m=pc&amp;a=page_c_topic_write_delete_confirm")) Then
-                    s2 = NSUtils.PickoutBefore(s2, "<a href=""./?m=pc&amp;a=page_c_topic_write_delete_confirm")
+                If (author_html.Contains("<a href=""./?m=pc&amp;a=page_c_topic_write_delete_confirm")) Then
+                    author_html = NSUtils.PickoutBefore(author_html, "<a href=""./?m=pc&amp;a=page_c_topic_write_delete_confirm")
                 End If
 
                 ' ゴミ掃除
-                s2 = s2.Replace("<a href=""./?m=pc&amp;a=page_c_topic_write_delete_confirm&amp;target_c_commu_topic_comment_id=245794"">削除</a>", "")
-                s2 = s2.Trim(" "c)
+                author_html = author_html.Replace("<a href=""./?m=pc&amp;a=page_c_topic_write_delete_confirm&amp;target_c_commu_topic_comment_id=245794"">削除</a>", "")
+                author_html = author_html.Trim(" "c)
 
                 ' An empty author means the post was deleted by the administrator. The ID becomes
                 ' 0 and the name stays empty.
-                If (s2 = "") Then
+                If (author_html = "") Then
                     ' これは管理人が書き込み削除した場合にnullだそうな。
                     comment_y.tc_user_name = ""
                     comment_y.tc_user_id = 0
                 Else
-                    comment_y.tc_user_id = NSUtils.PickoutText(s2, "target_c_member_id=([0-9]*?)"">").ToString
-                    comment_y.tc_user_name = NSUtils.PickoutText(s2, "target_c_member_id=[0-9]*?"">(.*?)</a>")
+                    comment_y.tc_user_id = NSUtils.PickoutText(author_html, "target_c_member_id=([0-9]*?)"">")
+                    comment_y.tc_user_name = NSUtils.PickoutText(author_html, "target_c_member_id=[0-9]*?"">(.*?)</a>")
                 End If
 
-                comment_y.tc_img_ids = PAUtils.GetImgIdListFromPhotoUL(s4)
-                comment_y.tc_text = NSUtils.PickoutText(s4, "<p class=""text"">(.*?)</p>\n</div>\n")
+                comment_y.tc_img_ids = PAUtils.GetImgIdListFromPhotoUL(comment_html)
+                comment_y.tc_text = NSUtils.PickoutText(comment_html, "<p class=""text"">(.*?)</p>\n</div>\n")
 
             Next
 
@@ -283,20 +282,20 @@ Public Class RebuildCommu
     ''' <remarks></remarks>
     Private Shared Function ReadCommu(ByRef topic_list As List(Of PneTopic)) As List(Of PneCommunity)
         Dim commu_list As List(Of PneCommunity)
-        Dim ss As String()
-        Dim s1 As String
+        Dim files As String()
+        Dim file_path As String
         Dim comu_fi As FileInfo
         Dim comu_id As Integer
-        Dim comu_s As String
+        Dim commu_html As String
         Dim commu_y As PneCommunity
-        Dim s2, s4 As String
+        Dim id_text, admin_html, photo_src As String
 
         commu_list = New List(Of PneCommunity)
 
-        ss = Directory.GetFiles(PACfg.PathCommuWork)
-        For Each s1 In ss
+        files = Directory.GetFiles(PACfg.PathCommuWork)
+        For Each file_path In files
 
-            comu_fi = New FileInfo(s1)
+            comu_fi = New FileInfo(file_path)
             If (comu_fi.Extension <> ".html") Then
                 Continue For
             End If
@@ -306,20 +305,20 @@ Public Class RebuildCommu
             End If
 
             ' ファイル名をコミュニティID数値に変換
-            s2 = comu_fi.Name
-            s2 = s2.Replace(".html", "")
-            s2 = s2.Replace("commu_", "")
+            id_text = comu_fi.Name
+            id_text = id_text.Replace(".html", "")
+            id_text = id_text.Replace("commu_", "")
             ' Unlike topic names, no trailing part after "_" is cut off here, so the whole
             ' remainder must be numeric.
-            If (IsNumeric(s2) = False) Then
+            If (IsNumeric(id_text) = False) Then
                 NSUtils.MsgInfo("次のファイルはコミュニティトップの形式ではありません。スキップします。" + comu_fi.Name)
                 Continue For
             End If
-            comu_id = Val(s2)
+            comu_id = Val(id_text)
 
-            comu_s = PAUtils.ReadTextPA(s1)
+            commu_html = PAUtils.ReadTextPA(file_path)
 
-            If (PneCommunity.IsCommuTopFormat(comu_s, s2) = False) Then
+            If (PneCommunity.IsCommuTopFormat(commu_html, id_text) = False) Then
                 NSUtils.MsgErr("次のファイルはコミュニティトップの形式ではありません。中断します。" + comu_fi.Name)
                 ' Returning Nothing makes the caller report that there is nothing to rebuild, so
                 ' no page is written at all.
@@ -330,21 +329,21 @@ Public Class RebuildCommu
             commu_list.Add(commu_y)
 
             commu_y.commu_id = comu_id
-            commu_y.commu_name = NSUtils.PickoutText(comu_s, "<tr><th>コミュニティ名</th><td>(.*?)</td></tr>")
+            commu_y.commu_name = NSUtils.PickoutText(commu_html, "<tr><th>コミュニティ名</th><td>(.*?)</td></tr>")
 
-            s4 = NSUtils.PickoutText(comu_s, "<p class=""photo""><img src=""(.*?)"" class=""pict"" alt=""コミュニティ写真"" /></p>")
-            commu_y.commu_img_id = NSUtils.PickoutText(s4, "filename=(.*?)&amp")
+            photo_src = NSUtils.PickoutText(commu_html, "<p class=""photo""><img src=""(.*?)"" class=""pict"" alt=""コミュニティ写真"" /></p>")
+            commu_y.commu_img_id = NSUtils.PickoutText(photo_src, "filename=(.*?)&amp")
 
-            commu_y.commu_start_date = NSUtils.PickoutText(comu_s, "<tr><th>開設日</th><td>(.*?)</td></tr>")
+            commu_y.commu_start_date = NSUtils.PickoutText(commu_html, "<tr><th>開設日</th><td>(.*?)</td></tr>")
 
-            s2 = NSUtils.PickoutText(comu_s, "<tr><th>管理者</th><td>(.*?)</td></tr>")
-            commu_y.commu_admin_id = NSUtils.PickoutText(s2, "target_c_member_id=([0-9]*?)"">")
-            commu_y.commu_admin_name = NSUtils.PickoutText(s2, ">(.*?)</a>")
+            admin_html = NSUtils.PickoutText(commu_html, "<tr><th>管理者</th><td>(.*?)</td></tr>")
+            commu_y.commu_admin_id = NSUtils.PickoutText(admin_html, "target_c_member_id=([0-9]*?)"">")
+            commu_y.commu_admin_name = NSUtils.PickoutText(admin_html, ">(.*?)</a>")
 
-            commu_y.commu_cat = NSUtils.PickoutText(comu_s, "<tr><th>カテゴリ</th><td>(.*?)</td></tr>")
-            commu_y.commu_member_count = NSUtils.PickoutText(comu_s, "<tr><th>メンバー数</th><td>(.*?)</td></tr>")
-            commu_y.commu_joken = NSUtils.PickoutText(comu_s, "<tr><th>参加条件と<br />公開範囲</th><td>(.*?)</td></tr>")
-            commu_y.commu_des = NSUtils.PickoutText(comu_s, "<tr><th>コミュニティ<br />説明文</th><td>(.*?)</td></tr>")
+            commu_y.commu_cat = NSUtils.PickoutText(commu_html, "<tr><th>カテゴリ</th><td>(.*?)</td></tr>")
+            commu_y.commu_member_count = NSUtils.PickoutText(commu_html, "<tr><th>メンバー数</th><td>(.*?)</td></tr>")
+            commu_y.commu_joken = NSUtils.PickoutText(commu_html, "<tr><th>参加条件と<br />公開範囲</th><td>(.*?)</td></tr>")
+            commu_y.commu_des = NSUtils.PickoutText(commu_html, "<tr><th>コミュニティ<br />説明文</th><td>(.*?)</td></tr>")
 
             ' A topic is attached only to a community whose commu_ page was read. Topics whose
             ' community page is absent are never written out.
@@ -369,17 +368,17 @@ Public Class RebuildCommu
     ''' </summary>
     ''' <remarks></remarks>
     Private Shared Sub ExportCommuAndTopic(ByVal commu_list As List(Of PneCommunity), ByVal cursor As Integer, ByRef form As PAForm)
-        Dim sb0 As StringBuilder
-        Dim i1 As Integer
+        Dim topic_list_html As StringBuilder
+        Dim serial As Integer
         Dim tpl_comu As String
         Dim tpl_topic As String
         Dim tpl_comment As String
-        Dim sb1 As StringBuilder
-        Dim sb2 As StringBuilder
-        Dim sb3 As StringBuilder
-        Dim s1 As String
-        Dim ss As Integer()
-        Dim s2 As String
+        Dim photo_list As StringBuilder
+        Dim comments_html As StringBuilder
+        Dim comment_photo_list As StringBuilder
+        Dim title As String
+        Dim size As Integer()
+        Dim row As String
 
         For Each comu_y In commu_list
             NSSw.f()
@@ -388,10 +387,10 @@ Public Class RebuildCommu
             tpl_comu = tpl_comu.Replace("{[CSS_NAME]}", PACfg.CssName)
             tpl_comu = tpl_comu.Replace("{[ファイル名]}", comu_y.FileName_F)
             tpl_comu = tpl_comu.Replace("{[写真ファイル名]}", comu_y.commu_img_id)
-            ss = PneImgAreaInfo.CalcImgWidthHeight(PACfg.PathCommuWork, comu_y.commu_img_id, 180)
-            ' ss(0) fills the width slot and ss(1) the height slot.
-            tpl_comu = tpl_comu.Replace("{[写真幅]}", ss(0))
-            tpl_comu = tpl_comu.Replace("{[写真高さ]}", ss(1))
+            size = PneImgAreaInfo.CalcImgWidthHeight(PACfg.PathCommuWork, comu_y.commu_img_id, 180)
+            ' size(0) fills the width slot and size(1) the height slot.
+            tpl_comu = tpl_comu.Replace("{[写真幅]}", size(0))
+            tpl_comu = tpl_comu.Replace("{[写真高さ]}", size(1))
             tpl_comu = tpl_comu.Replace("{[コミュニティ名]}", comu_y.commu_name)
             tpl_comu = tpl_comu.Replace("{[開設日]}", comu_y.commu_start_date)
             tpl_comu = tpl_comu.Replace("{[管理者名]}", comu_y.commu_admin_name)
@@ -401,33 +400,30 @@ Public Class RebuildCommu
             tpl_comu = tpl_comu.Replace("{[参加条件と公開範囲]}", comu_y.commu_joken)
             tpl_comu = tpl_comu.Replace("{[説明文]}", comu_y.commu_des)
 
-            sb0 = Nothing
-            If (sb0 Is Nothing) Then
-                sb0 = New StringBuilder
+            topic_list_html = New StringBuilder
 
-                i1 = 0
-                For Each y In comu_y.topics
-                    i1 += 1
-                    s2 = TPL_COMMU_TOPIC_LIST
-                    s1 = y.topic_title
-                    ' Titles longer than 25 characters are cut to 23 plus "...". A 30-character
-                    ' title becomes 26 characters.
-                    If (s1.Length > 25) Then
-                        s1 = s1.Substring(0, 23) + "..."
-                    End If
-                    ' The {[連番]} slot receives the topic's place in the list, from 1.
-                    s2 = s2.Replace("{[連番]}", i1)
-                    s2 = s2.Replace("{[ファイル名]}", y.FileName_F)
-                    ' The link text is "#", the title, then the comment count in parentheses, for
-                    ' example #Hello(12).
-                    s2 = s2.Replace("{[タイトル]}", "#" & s1 & "(" & y.comments.Count & ")")
-                    sb0.Append(s2)
-                Next
+            serial = 0
+            For Each y In comu_y.topics
+                serial += 1
+                row = TPL_COMMU_TOPIC_LIST
+                title = y.topic_title
+                ' Titles longer than 25 characters are cut to 23 plus "...". A 30-character
+                ' title becomes 26 characters.
+                If (title.Length > 25) Then
+                    title = title.Substring(0, 23) + "..."
+                End If
+                ' The {[連番]} slot receives the topic's place in the list, from 1.
+                row = row.Replace("{[連番]}", serial)
+                row = row.Replace("{[ファイル名]}", y.FileName_F)
+                ' The link text is "#", the title, then the comment count in parentheses, for
+                ' example #Hello(12).
+                row = row.Replace("{[タイトル]}", "#" & title & "(" & y.comments.Count & ")")
+                topic_list_html.Append(row)
+            Next
 
-            End If
             ' The topic list markup replaces {[トピック一覧]}. A community without topics gets an empty
             ' list.
-            tpl_comu = tpl_comu.Replace("{[トピック一覧]}", sb0.ToString)
+            tpl_comu = tpl_comu.Replace("{[トピック一覧]}", topic_list_html.ToString)
 
             PALocalFileManager.executeRebuild(PACfg.PathCommuWork + comu_y.FileName_F, tpl_comu)
             PAUtils.WriteTextPA(PACfg.PathCommuWork + comu_y.FileName_F, tpl_comu)
@@ -463,15 +459,15 @@ Public Class RebuildCommu
                 tpl_topic = tpl_topic.Replace("{[作成者]}", topic_y.user_name)
                 tpl_topic = tpl_topic.Replace("{[作成者ID]}", topic_y.user_id)
 
-                sb1 = New StringBuilder
+                photo_list = New StringBuilder
                 For Each photo_id In topic_y.img_ids
-                    sb1.Append("<li>" + PneImgAreaInfo.CreateImgTag(PACfg.PathCommuWork, photo_id, 120) + "</li>")
+                    photo_list.Append("<li>" + PneImgAreaInfo.CreateImgTag(PACfg.PathCommuWork, photo_id, 120) + "</li>")
                 Next
-                tpl_topic = tpl_topic.Replace("{[写真一覧]}", sb1.ToString)
+                tpl_topic = tpl_topic.Replace("{[写真一覧]}", photo_list.ToString)
 
                 tpl_topic = tpl_topic.Replace("{[本文]}", topic_y.text)
 
-                sb2 = New StringBuilder
+                comments_html = New StringBuilder
                 For Each comment_y In topic_y.comments
                     tpl_comment = TPL_COMMU_TOPIC_COMMENT
                     tpl_comment = tpl_comment.Replace("{[連番]}", comment_y.tc_seq)
@@ -485,18 +481,18 @@ Public Class RebuildCommu
 
                     tpl_comment = tpl_comment.Replace("{[本文]}", comment_y.tc_text)
 
-                    sb3 = New StringBuilder
+                    comment_photo_list = New StringBuilder
                     For Each photo_id In comment_y.tc_img_ids
-                        sb3.Append("<li>" + PneImgAreaInfo.CreateImgTag(PACfg.PathCommuWork, photo_id, 120) + "</li>")
+                        comment_photo_list.Append("<li>" + PneImgAreaInfo.CreateImgTag(PACfg.PathCommuWork, photo_id, 120) + "</li>")
                     Next
-                    tpl_comment = tpl_comment.Replace("{[写真一覧]}", sb3.ToString)
-                    sb2.Append(tpl_comment)
+                    tpl_comment = tpl_comment.Replace("{[写真一覧]}", comment_photo_list.ToString)
+                    comments_html.Append(tpl_comment)
 
                     tpl_topic = tpl_topic.Replace("{[コミュニティID]}", comu_y.commu_id)
                     tpl_topic = tpl_topic.Replace("{[コミュニティ名]}", comu_y.commu_name)
 
                 Next
-                tpl_topic = tpl_topic.Replace("{[書き込み]}", sb2.ToString)
+                tpl_topic = tpl_topic.Replace("{[書き込み]}", comments_html.ToString)
 
                 PALocalFileManager.executeRebuild(PACfg.PathCommuWork + topic_y.FileName_F, tpl_topic)
                 PAUtils.WriteTextPA(PACfg.PathCommuWork + topic_y.FileName_F, tpl_topic)

@@ -102,11 +102,11 @@ Public Class RebuildIndex : Inherits PAAction
         NSUtils.MkDirAll(PACfg.PathJsDir)
 
         Dim pathjs_jq As String = IO.Path.Combine(PACfg.PathJsDir, "jQuery.js")
-        Dim pathjs_napa As String = IO.Path.Combine(PACfg.PathJsDir, "drasaRel.js")
+        Dim pathjs_drasaRel As String = IO.Path.Combine(PACfg.PathJsDir, "drasaRel.js")
         Dim pathjs_pne As String = IO.Path.Combine(PACfg.PathJsDir, "pne.js")
 
         PAUtils.WriteResourceToFile(pathjs_jq, "js.jQuery.js")
-        PAUtils.WriteResourceToFile(pathjs_napa, "js.drasaRel.js")
+        PAUtils.WriteResourceToFile(pathjs_drasaRel, "js.drasaRel.js")
         PAUtils.WriteResourceToFile(pathjs_pne, "js.pne.js")
 
         If IO.Directory.Exists(PACfg.PathDiaryWork()) Then
@@ -176,13 +176,13 @@ Public Class RebuildIndex : Inherits PAAction
 
             Dim d As Integer = 0
             If x.StartsWith("f_d_") Then
-                Dim has As String = x
-                has = has.Replace("f_d_", "")
-                has = has.Replace(".html", "")
-                Dim hbs As String = y
-                hbs = hbs.Replace("f_d_", "")
-                hbs = hbs.Replace(".html", "")
-                d = Val(has) - Val(hbs)
+                Dim x_num As String = x
+                x_num = x_num.Replace("f_d_", "")
+                x_num = x_num.Replace(".html", "")
+                Dim y_num As String = y
+                y_num = y_num.Replace("f_d_", "")
+                y_num = y_num.Replace(".html", "")
+                d = Val(x_num) - Val(y_num)
             End If
             If x.StartsWith("f_commu_") Or x.StartsWith("f_topic_") Then
                 If x.StartsWith("f_commu_") And y.StartsWith("f_topic_") Then
@@ -190,25 +190,25 @@ Public Class RebuildIndex : Inherits PAAction
                 ElseIf x.StartsWith("f_topic_") And y.StartsWith("f_commu_") Then
                     d = -1
                 Else
-                    Dim has As String = x
-                    has = has.Replace("f_commu_", "")
-                    has = has.Replace("f_topic_", "")
-                    has = has.Replace(".html", "")
-                    Dim hbs As String = y
-                    hbs = hbs.Replace("f_commu_", "")
-                    hbs = hbs.Replace("f_topic_", "")
-                    hbs = hbs.Replace(".html", "")
-                    d = Val(has) - Val(hbs)
+                    Dim x_num As String = x
+                    x_num = x_num.Replace("f_commu_", "")
+                    x_num = x_num.Replace("f_topic_", "")
+                    x_num = x_num.Replace(".html", "")
+                    Dim y_num As String = y
+                    y_num = y_num.Replace("f_commu_", "")
+                    y_num = y_num.Replace("f_topic_", "")
+                    y_num = y_num.Replace(".html", "")
+                    d = Val(x_num) - Val(y_num)
                 End If
             End If
             If x.StartsWith("f_msg_") Then
-                Dim has As String = x
-                has = has.Replace("f_msg_", "")
-                has = has.Replace(".html", "")
-                Dim hbs As String = y
-                hbs = hbs.Replace("f_msg_", "")
-                hbs = hbs.Replace(".html", "")
-                d = Val(has) - Val(hbs)
+                Dim x_num As String = x
+                x_num = x_num.Replace("f_msg_", "")
+                x_num = x_num.Replace(".html", "")
+                Dim y_num As String = y
+                y_num = y_num.Replace("f_msg_", "")
+                y_num = y_num.Replace(".html", "")
+                d = Val(x_num) - Val(y_num)
             End If
             If x.StartsWith("f_album_") Then
                 If x.Contains("_image_") And Not y.Contains("_image_") Then
@@ -216,40 +216,40 @@ Public Class RebuildIndex : Inherits PAAction
                 ElseIf Not x.Contains("_image_") And y.Contains("_image_") Then
                     d = -1
                 ElseIf Not x.Contains("_image_") Then
-                    Dim has As String = x
-                    has = has.Replace("f_album_", "")
-                    has = has.Replace(".html", "")
-                    Dim hbs As String = y
-                    hbs = hbs.Replace("f_album_", "")
-                    hbs = hbs.Replace(".html", "")
-                    d = Val(has) - Val(hbs)
+                    Dim x_num As String = x
+                    x_num = x_num.Replace("f_album_", "")
+                    x_num = x_num.Replace(".html", "")
+                    Dim y_num As String = y
+                    y_num = y_num.Replace("f_album_", "")
+                    y_num = y_num.Replace(".html", "")
+                    d = Val(x_num) - Val(y_num)
                 Else
-                    Dim hbs As String = x
-                    hbs = hbs.Replace("f_album_", "")
-                    hbs = hbs.Replace(".html", "")
-                    Dim ha As String = PickoutBefore(hbs, "_")
-                    Dim hbs_y As String = y
-                    hbs_y = hbs_y.Replace("f_album_", "")
-                    hbs_y = hbs_y.Replace(".html", "")
-                    Dim hb As String = PickoutBefore(hbs_y, "_")
-                    d = Val(ha) - Val(hb)
+                    Dim x_rest As String = x
+                    x_rest = x_rest.Replace("f_album_", "")
+                    x_rest = x_rest.Replace(".html", "")
+                    Dim x_album As String = PickoutBefore(x_rest, "_")
+                    Dim y_rest As String = y
+                    y_rest = y_rest.Replace("f_album_", "")
+                    y_rest = y_rest.Replace(".html", "")
+                    Dim y_album As String = PickoutBefore(y_rest, "_")
+                    d = Val(x_album) - Val(y_album)
                     If d = 0 Then
                         '   同じアルバム
-                        hbs = PickoutAfter(hbs, "image_")
-                        hbs_y = PickoutAfter(hbs_y, "image_")
-                        d = Val(hbs) - Val(hbs_y)
+                        x_rest = PickoutAfter(x_rest, "image_")
+                        y_rest = PickoutAfter(y_rest, "image_")
+                        d = Val(x_rest) - Val(y_rest)
                     End If
 
                 End If
             End If
             If x.StartsWith("f_m_") Then
-                Dim has As String = x
-                has = has.Replace("f_m_", "")
-                has = has.Replace(".html", "")
-                Dim hbs As String = y
-                hbs = hbs.Replace("f_m_", "")
-                hbs = hbs.Replace(".html", "")
-                d = Val(has) - Val(hbs)
+                Dim x_num As String = x
+                x_num = x_num.Replace("f_m_", "")
+                x_num = x_num.Replace(".html", "")
+                Dim y_num As String = y
+                y_num = y_num.Replace("f_m_", "")
+                y_num = y_num.Replace(".html", "")
+                d = Val(x_num) - Val(y_num)
             End If
 
             Return d

@@ -55,7 +55,6 @@ Public Class RebuildMsg : Inherits PAAction
 			' For example, "msg_45.html" gives the id "45".
 			id = id.Replace(".html", "")
 			id = id.Replace("msg_", "")
-			Dim filename As String = id
 
 			Dim html As String = PAUtils.ReadTextPA(filepath)
 			' Any page in the wrong format aborts the run before any message is written.
@@ -66,7 +65,7 @@ Public Class RebuildMsg : Inherits PAAction
 			Dim msg_center_html As String = PickoutMidWithoutEscape(html, PACfg.GetExtensions("RebuildMsg.2.1", "<div id=""Center"">"), PACfg.GetExtensions("RebuildMsg.2.2", "</div><!-- Center -->"))
 			If msg_center_html = "" Then Throw New PAException("TYPE_INVALIDATE_FORMAT", "メッセージ内 msg_center_html")
 
-			pneMsg.id = filename
+			pneMsg.id = id
 
 			' 受信メッセージ
 			If IsMatchPattern(msg_center_html, PACfg.GetExtensions("RebuildMsg.3", "<th>差出人</th>")) Then
@@ -123,7 +122,6 @@ Public Class RebuildMsg : Inherits PAAction
 		cnt = 0
 		form.ProgressBar.Minimum = 0
 		form.ProgressBar.Maximum = listPneMessage.Count
-		form.ProgressBar.Maximum = listPneMessage.Count
 		' 再構成後のhtmlを書き出し
 		Dim listMsgDiv As StringBuilder = Nothing
 
@@ -150,15 +148,15 @@ Public Class RebuildMsg : Inherits PAAction
 					If msgTitle.Length > 13 Then
 						msgTitle = msgTitle.Substring(0, 12) & "..."
 					End If
-					Dim yuu As String
+					Dim prefix As String
 					' Every type other than 1 is labelled "送".
 					If msg.type = 1 Then
-						yuu = "受"
+						prefix = "受"
 					Else
-						yuu = "送"
+						prefix = "送"
 					End If
 					' For example, the 1st message, if received, gets the prefix "受1".
-					listMsgDivRow = listMsgDivRow.Replace("{[接頭]}", yuu & CStr(cntMsg))
+					listMsgDivRow = listMsgDivRow.Replace("{[接頭]}", prefix & CStr(cntMsg))
 					listMsgDivRow = listMsgDivRow.Replace("{[ファイル名]}", msg.FileName_F())
 					listMsgDivRow = listMsgDivRow.Replace("{[アンカー]}", msgTitle)
 					listMsgDiv.Append(listMsgDivRow)
