@@ -36,32 +36,32 @@ Public Class CheckAlbum : Inherits PAAction
 
             'アルバム一覧
             Dim page_name As String = "アルバム一覧" & page & "ページ目"
-            Dim html_m_search_a_member = _
+            Dim album_list_html = _
                 PAUtils.HttpGet(PACfg.UrlBase() & "?m=pc&a=page_fh_album_list&target_c_member_id=" & my_id & "&page=" & page, _
                                 cc, page_name, form)
             ' A page that fails the format check throws. A valid page without an album block
             ' is past the last page and ends the loop.
-            If PneAlbum.IsAlbumListFormat(html_m_search_a_member) = False Then
+            If PneAlbum.IsAlbumListFormat(album_list_html) = False Then
                 Throw New PAException("TYPE_INVALIDATE_FORMAT", page_name)
             End If
 
-            If html_m_search_a_member.Contains("<div class=""dparts albumList"">") = False Then
+            If album_list_html.Contains("<div class=""dparts albumList"">") = False Then
                 Exit Do
             End If
 
-            Dim stra_ields As List(Of String) = _
-                NSUtils.PickoutTexts(html_m_search_a_member, _
+            Dim album_cells As List(Of String) = _
+                NSUtils.PickoutTexts(album_list_html, _
                                      "<table>\n*<tr>\n*<td class=""photo"" rowspan=""4"">(.*?)</td>\n*</tr>\n*</table>")
-            For Each it_ield In stra_ields
-                Dim a_id As String = NSUtils.PickoutText(it_ield, "target_c_album_id=([0-9]+)[^0-9]")
+            For Each album_cell In album_cells
+                Dim a_id As String = NSUtils.PickoutText(album_cell, "target_c_album_id=([0-9]+)[^0-9]")
                 ' A non-numeric ID throws rather than being skipped, so id_list and title_list
                 ' keep one title per ID at the same index.
                 If IsNumeric(a_id) Then
                     id_list.Add(Val(a_id))
-                    Dim a_titile As String = NSUtils.PickoutText(it_ield, "<th>タイトル</th>\n<td colspan=""2"">(.*?)</td>")
-                    title_list.Add(a_titile)
+                    Dim a_title As String = NSUtils.PickoutText(album_cell, "<th>タイトル</th>\n<td colspan=""2"">(.*?)</td>")
+                    title_list.Add(a_title)
                 Else
-                    Throw New Exception("一覧のテキストからアルバムIDの取得に失敗：" & it_ield)
+                    Throw New Exception("一覧のテキストからアルバムIDの取得に失敗：" & album_cell)
                 End If
             Next
 

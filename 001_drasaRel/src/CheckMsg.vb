@@ -85,8 +85,6 @@ Public Class CheckMsg : Inherits PAAction
     ''' </summary>
     Private Function getLastLine(ByVal msg_list_html As String) As String
 
-        Dim sets As PASettings = PACfg.GetCurrentSettings()
-
         '一番上のリンクを取得　(日付とID)
         Dim y_list As String = NSUtils.PickoutText(msg_list_html, PACfg.GetExtensions("CheckMsg.1", "<h3>各月のメッセージ</h3></div>(.*?)</ul>"))
         If y_list = "" Then
@@ -98,7 +96,6 @@ Public Class CheckMsg : Inherits PAAction
         End If
         Dim y_list_li As List(Of String) = NSUtils.PickoutTexts(y_list, PACfg.GetExtensions("CheckMsg.3", "<li>(.*?)</li>"))
 
-        Dim y As Integer = 9999, m As Integer = 99
         If y_list_li.Count > 0 Then
             '一覧の一番上(最後)の月をセット
             Return y_list_li(y_list_li.Count - 1)

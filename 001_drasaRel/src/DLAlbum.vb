@@ -73,34 +73,28 @@ Public Class DLAlbum : Inherits PAAction
                 '一覧
                 Dim dst_name As String = "アルバムID=" & it_album & "(" & album_page & "ページ目)"
                 Dim url As String = PACfg.UrlBase & "?m=pc&a=page_fh_album&target_c_album_id=" & it_album & "&page=" & album_page
-                Dim html_alubum As String = PAUtils.HttpGet(url, ck, dst_name, form)
+                Dim album_html As String = PAUtils.HttpGet(url, ck, dst_name, form)
 
-                If PneAlbum.IsAlbumFormat(html_alubum) = False Then
+                If PneAlbum.IsAlbumFormat(album_html) = False Then
                     Throw New PAException("TYPE_INVALIDATE_FORMAT", dst_name)
                 End If
 
                 ' Page 1 is always saved. From page 2 on, a missing photo list heading means
                 ' the album has ended.
                 If album_page >= 2 Then
-                    If html_alubum.Contains("<h3>写真一覧</h3>") = False Then
+                    If album_html.Contains("<h3>写真一覧</h3>") = False Then
                         Exit Do
                     End If
                 End If
 
                 Dim sfile_base_name As String = "album_" & it_album & "_" & album_page & ".html"
-                PAUtils.WriteTextPA(PACfg.PathAlbumWork & sfile_base_name, html_alubum)
+                PAUtils.WriteTextPA(PACfg.PathAlbumWork & sfile_base_name, album_html)
                 collect_hrefs.Add(sfile_base_name)
 
                 If album_page = 1 Then
 
-                    'goを取得
-                    Dim sfile_base_name_go As String
-
-                    Dim ptn_go As String = "<td class=""photo"" rowspan=""5"">(.*?)</td>"
-                    sfile_base_name_go = NSUtils.PickoutText(html_alubum, ptn_go)
-
                     '表紙画像があれば取得
-                    sfile_base_name_go = NSUtils.PickoutText(html_alubum, "<img src=""\.\/img\.php\?filename=(.*?)\&amp;")
+                    Dim sfile_base_name_go As String = NSUtils.PickoutText(album_html, "<img src=""\.\/img\.php\?filename=(.*?)\&amp;")
                     ' Names taken from the page become local paths, so one that resolves
                     ' outside PathAlbumWork is rejected.
                     If IsInAlbumWork(sfile_base_name_go) = False Then
@@ -113,7 +107,7 @@ Public Class DLAlbum : Inherits PAAction
                 End If
 
                 '個別ページ処理
-                Dim idlist As List(Of String) = NSUtils.PickoutTexts(html_alubum, "<p class=""image"">(.*?)</p>")
+                Dim idlist As List(Of String) = NSUtils.PickoutTexts(album_html, "<p class=""image"">(.*?)</p>")
                 For Each e_id In idlist
 
                     Dim it_id As String = NSUtils.PickoutText(e_id, "target_c_album_image_id=([0-9]+)[^0-9]")
@@ -131,7 +125,7 @@ Public Class DLAlbum : Inherits PAAction
 
 
                     '写真のURLから画像をダウンロード
-                    Dim image_go_id As List(Of String) = NSUtils.PickoutTexts(html_alubum, "<p class=""image"">(.*?)</p>")
+                    Dim image_go_id As List(Of String) = NSUtils.PickoutTexts(album_html, "<p class=""image"">(.*?)</p>")
                     For Each image_go_it In image_go_id
 
                         Dim sfile_image_base_name As String = NSUtils.PickoutText(image_go_it, "<img src=""\.\/img\.php\?filename=(.*?)\&amp;")
@@ -147,7 +141,7 @@ Public Class DLAlbum : Inherits PAAction
                 Next
 
                 '「次を表示」があればループを継続する
-                If html_alubum.Contains(">次を表示</a>") = False Then
+                If album_html.Contains(">次を表示</a>") = False Then
                     Exit Do
                 End If
                 album_page += 1

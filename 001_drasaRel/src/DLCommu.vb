@@ -29,12 +29,10 @@ Public Class DLCommu
 
         'CookieContainerの取得（headerに認証情報をセット）
         Dim cc As New System.Net.CookieContainer
-        Dim memberid = PAUtils.DLCommon(form.TextBoxUserName.Text, form.TextBoxPassword.Text, cc, form)
+        PAUtils.DLCommon(form.TextBoxUserName.Text, form.TextBoxPassword.Text, cc, form)
 
         'フォームチェック
         Dim commu_id = form.TextBoxCommuId.Text
-        Dim user = form.TextBoxUserName.Text
-        Dim pass = form.TextBoxPassword.Text
         ' An empty id or "0" is refused before the community top page is requested.
         If commu_id = "" Or commu_id = "0" Then
             Throw New PAException("TYPE_INVALIDATE_OPERATION", "コミュニティIDに数字を入力してください。")

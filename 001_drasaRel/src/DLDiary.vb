@@ -26,10 +26,10 @@ Public Class DLDiary
         Dim memberid = PAUtils.DLCommon(form.TextBoxUserName.Text, form.TextBoxPassword.Text, cc, form)
 
         ' Counts entry pages saved since the last confirmation.
-        Dim ds_p2d As Integer
+        Dim saved_since_confirm As Integer
         Dim sets As PASettings = PACfg.GetCurrentSettings
 
-        ds_p2d = 0
+        saved_since_confirm = 0
 
         Dim cal_cur As New zenviTor.NSCalendarCursor(CInt(sets.StartYear), CInt(sets.StartMonth))
         While cal_cur.moveNext
@@ -39,12 +39,12 @@ Public Class DLDiary
             Dim idx_m As Integer = cal_cur.GetIndexM
 
             '年月インデックスから日記一覧を取得
-            Dim diary_d_list_list As New List(Of String)
+            Dim diary_file_list As New List(Of String)
             Dim page_idx As Integer = 1
-            Dim is_my_cont_diary As Boolean = False
+            Dim is_last_list_page As Boolean = False
             ' List pages for a month are fetched until one lacks "件を表示", which is taken to mean
             ' the month has no more entries.
-            While Not is_my_cont_diary
+            While Not is_last_list_page
                 susctr.SuspendCheck(10)
 
                 Dim m_url As String = PACfg.UrlBase() & "?m=pc&a=page_fh_diary_list&target_c_member_id=" & memberid & "&year=" & idx_y & "&month=" & idx_m & "&page=" & page_idx
@@ -56,7 +56,7 @@ Public Class DLDiary
                 End If
 
                 If Not m_text.Contains("件を表示") Then
-                    is_my_cont_diary = True
+                    is_last_list_page = True
                     Exit While
                 End If
                 ' Shows the month being processed in the start year and month boxes.
@@ -68,12 +68,12 @@ Public Class DLDiary
                 ' Asked only on the first list page of a month, and only once more than 20 entry
                 ' pages have been saved. No cancels the whole run; yes resets the count.
                 If page_idx = 1 Then
-                    If ds_p2d > 20 Then 'ページを進めるときだけ。
-                        If zenviTor.NSUtils.MsgConfirm(ds_p2d & "件処理しました。さらに" & log_pageinfo & "以降も取得しますか？") Then
+                    If saved_since_confirm > 20 Then 'ページを進めるときだけ。
+                        If zenviTor.NSUtils.MsgConfirm(saved_since_confirm & "件処理しました。さらに" & log_pageinfo & "以降も取得しますか？") Then
                         Else
                             Throw New PAException("TYPE_USER_CANCEL", "")
                         End If
-                        ds_p2d = 0
+                        saved_since_confirm = 0
                     End If
                 End If
 
@@ -88,16 +88,16 @@ Public Class DLDiary
 
                     Dim d_page_idx As Integer = 1
 
-                    Dim is_my_cont_diary_d As Boolean = False
+                    Dim is_last_diary_page As Boolean = False
                     Dim d_content_hist As String = ""
-                    While Not is_my_cont_diary_d
+                    While Not is_last_diary_page
                         susctr.SuspendCheck(10)
                         Dim d_url = PACfg.UrlBase() & "?m=pc&a=page_fh_diary&target_c_diary_id=" & d_id & "&page=" & d_page_idx
                         Dim d_text As String = PAUtils.HttpGet(d_url, cc, log_pageinfo & "の日記" & d_id & "_" & d_page_idx, form)
                         ' A page identical to the one just fetched ends this entry, so repeated
                         ' content for a page beyond the last cannot loop.
                         If d_content_hist = d_text Then 'トップページと同じ内容を掴んでくることがあるのを対策
-                            is_my_cont_diary_d = True
+                            is_last_diary_page = True
                             Exit While
                         End If
                         d_content_hist = d_text
@@ -106,7 +106,7 @@ Public Class DLDiary
                         ' the last; page 1 is always saved.
                         If Not d_text.Contains(PACfg.GetExtensions("DLDiary.5", "<h3>コメント</h3>")) Then
                             If (d_page_idx >= 2) Then
-                                is_my_cont_diary_d = True
+                                is_last_diary_page = True
                                 Exit While
                             End If
                         End If
@@ -116,9 +116,9 @@ Public Class DLDiary
                             PAPermission.DecrementRemainder()
                             form.LabelRemainderDiaryCount.Text = PAPermission.GetRemainderDiary
                         End If
-                        ds_p2d += 1
+                        saved_since_confirm += 1
                         PAUtils.WriteTextPA(PACfg.PathDiaryWork & "d_" & d_id & "_" & d_page_idx & ".html", d_text)
-                        diary_d_list_list.Add("d_" & d_id & "_" & d_page_idx & ".html")
+                        diary_file_list.Add("d_" & d_id & "_" & d_page_idx & ".html")
 
                         '日記付属メディア保存処理
                         Dim diary_item_list As List(Of String) = zenviTor.NSUtils.PickoutTexts(d_text, PACfg.GetExtensions("DLDiary.4", "<ul class=""photo"">(.*?)</ul>"))
@@ -131,7 +131,7 @@ Public Class DLDiary
                                 End If
                                 Dim diary_photo_url As String = PACfg.UrlBase() & "img.php?filename=" & cp & "&m=pc"
                                 PAUtils.HttpGet_ImgStoreOnce(diary_photo_url, cc, PACfg.PathDiaryWork & cp, log_pageinfo & "の日記" & d_id & "_" & d_page_idx & " 画像" & cp, form)
-                                diary_d_list_list.Add(cp)
+                                diary_file_list.Add(cp)
                             Next
                         Next
 
@@ -140,7 +140,7 @@ Public Class DLDiary
                             d_page_idx += 1
                         Else
                             'コメントはすべて表示されている
-                            is_my_cont_diary_d = True
+                            is_last_diary_page = True
                             Exit While
                         End If
 
@@ -160,13 +160,13 @@ Public Class DLDiary
 
             ' Months with nothing saved get no index. The month is zero-padded, so year 2010,
             ' month 3 gives d_list_2010_03.html.
-            If diary_d_list_list.Count <> 0 Then
-                Dim d_htmldp_list_list As String = "<html><body>"
-                For Each d In diary_d_list_list
-                    d_htmldp_list_list &= "<a target='sns_d' href='" & d & "'>" & d & "</a><br />"
+            If diary_file_list.Count <> 0 Then
+                Dim diary_list_html As String = "<html><body>"
+                For Each d In diary_file_list
+                    diary_list_html &= "<a target='sns_d' href='" & d & "'>" & d & "</a><br />"
                 Next
-                d_htmldp_list_list &= "</body></html>"
-                PAUtils.WriteTextPA(PACfg.PathDiaryWork & "d_list_" & idx_y & "_" & String.Format("{0:00}", idx_m) & ".html", d_htmldp_list_list)
+                diary_list_html &= "</body></html>"
+                PAUtils.WriteTextPA(PACfg.PathDiaryWork & "d_list_" & idx_y & "_" & String.Format("{0:00}", idx_m) & ".html", diary_list_html)
             End If
         End While
     End Sub

@@ -20,7 +20,7 @@ Public Class DLMember
         ' end with a directory separator.
         NSUtils.MkDirAll(PACfg.PathMemberWork())
         Dim ic As New Net.CookieContainer
-        Dim err = PAUtils.DLCommon(form.TextBoxUserName.Text, form.TextBoxPassword.Text, ic, form)
+        PAUtils.DLCommon(form.TextBoxUserName.Text, form.TextBoxPassword.Text, ic, form)
         Dim setting = PACfg.GetCurrentSettings()
 
         ' The friend list has to be fetched first; the loop also uses its count to decide when to
@@ -90,7 +90,7 @@ Public Class DLMember
             ' When no photo matches, the notice is shown once per instance because the flag is
             ' Static.
             If Img = "" Then
-                Static printed As String = True
+                Static printed As Boolean = True
                 If printed Then
                     NSUtils.MsgInfo("一部のプロフィール写真は特殊な方式の為、ダウンロードされません。")
                     printed = False

@@ -19,7 +19,7 @@ Public Class DLMsg
         NSUtils.MkDirAll(PACfg.PathMsgWork())
 
         Dim ic As New Net.CookieContainer
-        Dim err = PAUtils.DLCommon(form.TextBoxUserName.Text, form.TextBoxPassword.Text, ic, form)
+        PAUtils.DLCommon(form.TextBoxUserName.Text, form.TextBoxPassword.Text, ic, form)
 
         Dim setting = PACfg.GetCurrentSettings()
 
@@ -35,7 +35,7 @@ Public Class DLMsg
             Dim url_dllist_file As New List(Of String) ''前回の分としてのメンバーIDリスト
             ' Also carries the previous page's HTML across the inbox/outbox switch within the same
             ' month.
-            Dim err_found As String = Nothing
+            Dim prev_list_html As String = Nothing
 
             For box_kind As Integer = 1 To 2
                 Dim box_str As String
@@ -63,11 +63,11 @@ Public Class DLMsg
 
                     ' Two identical responses in a row stop the run instead of looping forever on
                     ' a page that never changes.
-                    If Not err_found Is Nothing And err_found = msg_list_html Then
+                    If Not prev_list_html Is Nothing And prev_list_html = msg_list_html Then
                         Throw New PAException("TYPE_AVOIDED_SAME_RESPONSE", msg_title)
                     End If
 
-                    err_found = msg_list_html
+                    prev_list_html = msg_list_html
 
                     If Not msg_list_html.Contains(PACfg.GetExtensions("DLMsg.1", "<h3>各月のメッセージ</h3>")) Then
                         Throw New PAException("TYPE_INVALIDATE_FORMAT", msg_title)
@@ -127,7 +127,7 @@ Public Class DLMsg
                                 msg_duplicate_alert = True
                             End If
                             form.DisplayMessage("【アクセス省略】" & msg_title & "のメッセージ" & msg_id & "は保存済みです。")
-                            c_msg = CType(PAUtils.ReadTextPA(PACfg.PathMsgWork() & "msg_" & msg_id & ".html"), String)
+                            c_msg = PAUtils.ReadTextPA(PACfg.PathMsgWork() & "msg_" & msg_id & ".html")
                         Else
                             c_msg = PAUtils.HttpGet(url_msg, ic, msg_title & "のメッセージ ID=" & msg_id, form)
                             ' Only freshly fetched pages are checked for the detail heading;

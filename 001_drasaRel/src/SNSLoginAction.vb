@@ -21,24 +21,24 @@ Public Class SNSLoginAction
     Public Overrides Sub executeMain(ByRef form As PAForm)
 
         Dim cookcon As New System.Net.CookieContainer
-        Dim resopns_sns As String, responce As String, refer As String, html_prof As String
+        Dim top_html As String, login_html As String, refer As String, html_prof As String
         Dim pid As Double
         Dim loginurl As String
         Dim oklogin As String
         Dim configProfUrl As String
-        Dim resoponseProf As String
+        Dim prof_html As String
 
         Dim prof_list As List(Of String)
 
         '★ SNSにあるか)
         Try
-            resopns_sns = PAUtils.HttpGet(PACfg.UrlBase, cookcon, "URL:" & PACfg.UrlBase, form)
+            top_html = PAUtils.HttpGet(PACfg.UrlBase, cookcon, "URL:" & PACfg.UrlBase, form)
         Catch eurle As System.Net.WebException
             Throw New PAException("TYPE_INVALIDATE_OPERATION", PACfg.UrlBase & " にアクセスできません。")
         End Try
 
         '★ 正しいSNS?)
-        Dim sns_type As String = PAUtils.ClassificationSNS(resopns_sns, form)
+        Dim sns_type As String = PAUtils.ClassificationSNS(top_html, form)
         If IsNothing(sns_type) Then
             Throw New PAException("TYPE_INVALIDATE_OPERATION", "URLにアクセスできません。")
         End If
@@ -49,7 +49,7 @@ Public Class SNSLoginAction
             Throw New PAException("TYPE_INVALIDATE_OPERATION", "記録されているSNSと型式が異なります。：" & sns_type)
         End If
 
-        PAUtils.CheckAccessAllowed(resopns_sns)
+        PAUtils.CheckAccessAllowed(top_html)
 
         '★ ID/PSWD有)
         If String.IsNullOrWhiteSpace(form.TextBoxUserName.Text) OrElse String.IsNullOrWhiteSpace(form.TextBoxPassword.Text) Then
@@ -74,13 +74,13 @@ Public Class SNSLoginAction
         ' The extension default is empty, so the login form is posted to UrlBase itself.
         loginurl = PACfg.UrlBase & PACfg.GetExtensions("SNSLoginAction.loginurl", "")
         Dim loginretry As New NSMap
-        responce = PAUtils.HttpPost(loginurl, logincon, cookcon, "ログイン", form, loginretry)
+        login_html = PAUtils.HttpPost(loginurl, logincon, cookcon, "ログイン", form, loginretry)
 
-        PAUtils.CheckAccessAllowed(responce)
+        PAUtils.CheckAccessAllowed(login_html)
 
         ' Login counts as successful only when the response holds the logout marker.
         oklogin = PACfg.GetExtensions("SNSLoginAction.oklogin", "a=do_inc_page_header_logout")
-        If Not responce.Contains(oklogin) Then
+        If Not login_html.Contains(oklogin) Then
             Throw New PAException("TYPE_INVALIDATE_OPERATION", "ログインに失敗しました。")
         End If
 
@@ -108,18 +108,18 @@ Public Class SNSLoginAction
             '★ プロフィール設定を薄く調べる)
             Dim configUrl As String = PACfg.UrlBase & "?m=pc&a=page_h_config_prof"
             refer = "『プロフィール項目一覧』"
-            resoponseProf = PAUtils.HttpGet(configUrl, cookcon, refer, form)
+            prof_html = PAUtils.HttpGet(configUrl, cookcon, refer, form)
 
-            resoponseProf = NSUtils.PickoutMidWithoutEscape(resoponseProf, "<div id=""Center"">", "</div><!-- Center -->")
+            prof_html = NSUtils.PickoutMidWithoutEscape(prof_html, "<div id=""Center"">", "</div><!-- Center -->")
             Dim sb_prof As New System.Text.StringBuilder
             ' When the Center block is missing, the built-in item list is used instead.
-            If Not resoponseProf = "" Then
+            If Not prof_html = "" Then
                 '' 現状は名前・自己紹介・生年月日・検索設定・メールアドレス・
-                If Not resoponseProf.Contains("<h3>プロフィール変更</h3>") Then
+                If Not prof_html.Contains("<h3>プロフィール変更</h3>") Then
                     Throw New PAException("TYPE_INVALIDATE_FORMAT", "『プロフィール項目一覧』")
                 End If
 
-                prof_list = NSUtils.PickoutTexts(resoponseProf, "<th>(.*?)</th>")
+                prof_list = NSUtils.PickoutTexts(prof_html, "<th>(.*?)</th>")
                 For Each prof As String In prof_list
                     prof = prof.Replace("<strong>※</strong>", "").Trim
                     ' Search settings and nickname are left out, and birth year is stored as age.
