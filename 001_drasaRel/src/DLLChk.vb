@@ -1,6 +1,3 @@
-Imports System.IO.StreamWriter
-Imports System.Windows.Forms
-
 Public Class DLLChk
 
     ''' <summary>

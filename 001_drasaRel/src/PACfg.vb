@@ -173,7 +173,7 @@ Public Class PACfg
     ''' Sorts newest first by the last write time of settings.xml, because y is compared with x. A
     ''' missing file reports the earliest time FileInfo gives, so it sorts last.
     ''' </summary>
-    Public Class MyComparer
+    Public Class LastWrittenFirstComparer
         Implements IComparer(Of NSKeyValue)
         Public Function Compare(x As NSKeyValue, y As NSKeyValue) As Integer Implements System.Collections.Generic.IComparer(Of NSKeyValue).Compare
             Dim path_x As String = Path.Combine(Path.Combine(PAUtils.PATH_APP_ROOT, x.key), FILENAME_SETTINGS)
@@ -207,7 +207,7 @@ Public Class PACfg
                 ret.Add(skv)
             End If
         Next
-        ret.Sort(New MyComparer())
+        ret.Sort(New LastWrittenFirstComparer())
         Return ret
     End Function
     ''' <summary>

@@ -342,10 +342,7 @@ Public Class PAForm
         End If
         action = actionType.InvokeMember(Nothing, Reflection.BindingFlags.CreateInstance, Nothing, Nothing, Nothing)
 
-        Dim iinvo As zenviTor.NSAction.I_InVo
-        iinvo = invo
-        NSActionControl.ActionInvoker(action, iinvo)
-        invo = iinvo
+        NSActionControl.ActionInvoker(action, invo)
     End Sub
 
     Private Sub TextBoxCommuId_Validating(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles TextBoxCommuId.Validating

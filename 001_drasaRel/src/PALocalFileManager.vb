@@ -39,8 +39,7 @@ Public Class PALocalFileManager
             If newsrc <> "" Then
                 ' Replaces every occurrence of src in the page, not just this tag.
                 savetext = savetext.Replace(src, newsrc)
-                Dim lpath As String = ""
-                lpath = newsrc.Replace("../", "")
+                Dim lpath As String = newsrc.Replace("../", "")
                 lpath = lpath.Replace("/", PAUtils.DIR_SEPARATOR)
                 lpath = Path.Combine(PACfg.PathSnsRoot(), lpath)
                 ' The two lists stay index-aligned. Each local path is kept once, paired with the
@@ -58,14 +57,13 @@ Public Class PALocalFileManager
     Public Shared Sub Flush(ByRef myForm As PAForm)
         ' Uses a new, empty container rather than the session cookie from PACfg.
         Dim cookie As New System.Net.CookieContainer()
-        Dim existCount As Integer = 0
+        Dim missingCount As Integer = 0
         Dim doneCount As Integer = 0
         Dim localRoot As String = New DirectoryInfo(Path.Combine(PACfg.PathSnsRoot(), "localfile")).FullName & Path.DirectorySeparatorChar
         For idx As Integer = 0 To localPathList.Count - 1
             Dim lpath As String = localPathList(idx)
-            Dim url As String = accessUrlList(idx)
             If Not File.Exists(lpath) Then
-                existCount = existCount + 1
+                missingCount = missingCount + 1
             End If
         Next
         For idx As Integer = 0 To localPathList.Count - 1
@@ -83,7 +81,7 @@ Public Class PALocalFileManager
                     If Not fileinfo.FullName.StartsWith(localRoot) Then Continue For
                     NSUtils.MkDirAll(fileinfo.DirectoryName)
                     doneCount = doneCount + 1
-                    Dim msg As String = "再構成後のHTMLに含まれた画像 " + doneCount.ToString + "個目/" + existCount.ToString + vbNewLine + lpath
+                    Dim msg As String = "再構成後のHTMLに含まれた画像 " + doneCount.ToString + "個目/" + missingCount.ToString + vbNewLine + lpath
                     PAUtils.HttpGet_ImgStoreOnce(url, cookie, lpath, msg, myForm)
                 Catch ex As Exception
                     'エラーの場合

@@ -16,11 +16,11 @@ Public Class PAScoreViewForm
 
         ' 初期処理
         ' アクションオブジェクトの作成  
-        Dim action_vo As ScoreView.SVInVo = New PAAction.PAInVo
+        Dim action_vo As New PAAction.PAInVo
         ' Owner is Nothing unless this form was shown with an owner.
-        DirectCast(action_vo, PAAction.PAInVo)._paform = Owner
-        DirectCast(action_vo, PAAction.PAInVo)._showFinPop = False
-        DirectCast(action_vo, PAAction.PAInVo)._paScoreViewForm = Me
+        action_vo._paform = Owner
+        action_vo._showFinPop = False
+        action_vo._paScoreViewForm = Me
 
         ' 特定のアクションを行う
         Dim action As NSAction = Nothing
@@ -35,9 +35,8 @@ Public Class PAScoreViewForm
         action = System.Activator.CreateInstance(actionType)
 
         ' voオブジェクトを抽象化された関数に渡す
-        Dim IOVo As Object = NSActionControl.ActionInvoker(action, DirectCast(action_vo, NSAction.I_InVo))
         ' 出力オブジェクト(具象クラス)取得
-        Dim out_vo As ScoreView.SVOutVo = DirectCast(IOVo, ScoreView.SVOutVo)
+        Dim out_vo As ScoreView.SVOutVo = DirectCast(NSActionControl.ActionInvoker(action, action_vo), ScoreView.SVOutVo)
 
         LabelCountDiary.Text = out_vo.count_diary
         LabelCountMsg.Text = out_vo.count_msg

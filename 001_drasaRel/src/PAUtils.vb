@@ -332,7 +332,7 @@ Public Class PAUtils
         If memberListRaw = "" Then
             Return Nothing
         End If
-        Dim memberId As String = NSUtils.PickoutText(text, "target_c_member_id=([0-9]*?)"">").ToString
+        Dim memberId As String = NSUtils.PickoutText(text, "target_c_member_id=([0-9]*?)"">")
         Dim nickname As String = NSUtils.PickoutText(text, "target_c_member_id=[0-9]*?"">(.*?)</a>")
         Dim retList As New List(Of String)
         retList.Add(memberId)
@@ -357,11 +357,9 @@ Public Class PAUtils
         ' The key is a file name; member 42 gives "m_prof_42.html". Only members whose profile
         ' page was saved get a link.
         If nicknameWithLinkCache.ContainsKey("m_prof_" & member_id & ".html") Then
-            Dim str As String = "<a href='../member_work/f_m_" & member_id & ".html'>" & nickname & "</a>"
-            Return str
+            Return "<a href='../member_work/f_m_" & member_id & ".html'>" & nickname & "</a>"
         Else
-            Dim str As String = "" & nickname & "<small>id=" & member_id & "</small>"
-            Return str
+            Return nickname & "<small>id=" & member_id & "</small>"
         End If
     End Function
 

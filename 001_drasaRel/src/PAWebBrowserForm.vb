@@ -140,8 +140,8 @@ Public Class PAWebBrowserForm
     ''' </summary>
     Public Sub SetValue(ByVal elename As String, ByVal value As String)
         Dim doc As HtmlElementCollection = WebBrowser.Document.All
-        Dim ele_email As HtmlElementCollection = doc.GetElementsByName(elename)
-        ele_email(0).InnerText = value
+        Dim elements As HtmlElementCollection = doc.GetElementsByName(elename)
+        elements(0).InnerText = value
     End Sub
 
     Private currentAction As Integer

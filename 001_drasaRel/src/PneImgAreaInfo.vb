@@ -59,9 +59,9 @@ Public Class PneImgAreaInfo
     ''' the tag. The link opens the full-size picture in a new window.
     ''' </summary>
     Public Shared Function CreateImgTag(ByVal dir As String, ByVal filename As String, ByVal maxsize As Integer) As String
-        Dim widthAndheight600 As Integer() = CalcImgWidthHeight(dir, filename, maxsize)
+        Dim widthAndHeight As Integer() = CalcImgWidthHeight(dir, filename, maxsize)
 
-        Return "<a href=""" & filename & """ target=""_blank""><img src=""" & filename & """ width=""" & widthAndheight600(0) & "px"" height=""" & widthAndheight600(1) & "px"" /></a>"
+        Return "<a href=""" & filename & """ target=""_blank""><img src=""" & filename & """ width=""" & widthAndHeight(0) & "px"" height=""" & widthAndHeight(1) & "px"" /></a>"
     End Function
 
     ''' <summary>
@@ -117,12 +117,12 @@ Public Class PneImgAreaInfo
     ''' maxsize are never enlarged. For example, 800 x 400 with maxsize 600 gives a ratio of 1.333,
     ''' so the result is 600 x 300.
     ''' </summary>
-    Private Shared Function calcWidthHeight(ByVal orgWidth As Integer, ByVal orgHeight As Integer, ByVal maxsize As ItemActivation) As Integer()
+    Private Shared Function calcWidthHeight(ByVal orgWidth As Integer, ByVal orgHeight As Integer, ByVal maxsize As Integer) As Integer()
         Dim max_wh As Integer = Math.Max(orgWidth, orgHeight)
 
         If (max_wh > maxsize) Then
             ' Here max_wh > maxsize, so percent > 1 and dividing by it only reduces.
-            Dim percent As Double = CType(max_wh, Double) / CType(CType(maxsize, Integer), Double)
+            Dim percent As Double = max_wh / maxsize
             orgWidth = CInt(Math.Round(orgWidth / percent))
             orgHeight = CInt(Math.Round(orgHeight / percent))
         End If

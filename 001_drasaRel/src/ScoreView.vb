@@ -65,11 +65,11 @@ Public Class ScoreView
         End If
 
         ''自己紹介
-        Dim my_intro As Double = 0&
+        Dim my_intro As Double = 0
         If IO.Directory.Exists(PACfg.PathMemberWork) Then
-            Dim member_json As String = IO.Path.Combine(PACfg.PathMemberWork, "member.xml")
-            If IO.File.Exists(member_json) Then
-                Dim readMember As String = PAUtils.ReadTextPA(member_json)
+            Dim member_xml As String = IO.Path.Combine(PACfg.PathMemberWork, "member.xml")
+            If IO.File.Exists(member_xml) Then
+                Dim readMember As String = PAUtils.ReadTextPA(member_xml)
                 ' A missing file or tag, or a non-numeric value, leaves the self-intro count at 0.
                 Dim cntmyintro As String = NSUtils.PickoutText(readMember, "<CountMyIntro>([0-9]+)</CountMyIntro>")
                 If IsNumeric(cntmyintro) Then
@@ -94,8 +94,7 @@ Public Class ScoreView
         Dim total_score As Double = (count_recent_diary + count_recent_msg + count_recent_album_c) + intrScore
 
         Dim Level_Diary As String
-        Dim level_d As Integer = count_recent_diary
-        Select Case level_d
+        Select Case count_recent_diary
             Case 0 To 2
                 Level_Diary = "レベル0"
             Case 3
@@ -128,20 +127,20 @@ Public Class ScoreView
                 Level_Msg = "？？？"
         End Select
 
-        Dim Level_Ablum As String
+        Dim Level_Album As String
         Select Case count_recent_album_c
             Case 0 To 2
-                Level_Ablum = "レベル0"
+                Level_Album = "レベル0"
             Case 3 To 9
-                Level_Ablum = "レベル1 見習いカメラマン"
+                Level_Album = "レベル1 見習いカメラマン"
             Case 10 To 29
-                Level_Ablum = "レベル2 筆マメちゃん"
+                Level_Album = "レベル2 筆マメちゃん"
             Case 30 To 59
-                Level_Ablum = "レベル3 世界のカメラ王"
+                Level_Album = "レベル3 世界のカメラ王"
             Case Is >= 60
-                Level_Ablum = "レベル4 アルバムマスター"
+                Level_Album = "レベル4 アルバムマスター"
             Case Else
-                Level_Ablum = "？？？"
+                Level_Album = "？？？"
         End Select
 
         Dim Level_Network As String
@@ -175,7 +174,7 @@ Public Class ScoreView
 
         res.count_diary_desc = Level_Diary
         res.count_msg_desc = Level_Msg
-        res.count_album_desc = Level_Ablum
+        res.count_album_desc = Level_Album
         res.count_member_desc = Level_Network
         ' outVo is set only here, so an exception earlier leaves no result.
         outVo = res
