@@ -31,7 +31,7 @@ Public Class DLMember
 
         '文字列ベースで自動取得でDL
 
-        Dim friend_id_list As New List(Of String) ''前回の分としてのメンバーIDリスト
+        Dim friend_file_list As New List(Of String) ''前回の分としてのメンバーIDリスト
         Dim url_dllist_start_id As Integer
         Dim url_dllist_last_id As Integer
 
@@ -56,7 +56,7 @@ Public Class DLMember
             ' The list is empty at the start and after each index page is written. The next member
             ' therefore opens a new range, e.g. members 101 to 130 give a_list_101_130.html.
             ' Non-numeric member IDs make CInt throw.
-            If friend_id_list.Count = 0 Then
+            If friend_file_list.Count = 0 Then
                 url_dllist_start_id = CInt(member_id)
             End If
             url_dllist_last_id = CInt(member_id)
@@ -74,7 +74,7 @@ Public Class DLMember
             End If
 
             PAUtils.WriteTextPA(PACfg.PathMemberWork() & "m_prof_" & member_id & ".html", c_prof)
-            friend_id_list.Add("m_prof_" & member_id & ".html")
+            friend_file_list.Add("m_prof_" & member_id & ".html")
 
             Dim introurl As String = PACfg.UrlBase() & "?m=pc&a=page_fh_intro&target_c_member_id=" & member_id
 
@@ -84,7 +84,7 @@ Public Class DLMember
             End If
 
             PAUtils.WriteTextPA(PACfg.PathMemberWork() & "m_intro_" & member_id & ".html", c_intro)
-            friend_id_list.Add("m_intro_" & member_id & ".html")
+            friend_file_list.Add("m_intro_" & member_id & ".html")
 
             Dim Img As String = NSUtils.PickoutText(c_prof, PACfg.GetExtensions("CheckMember.5", "<img src=""\.\/img\.php\?filename=(.*?)\&amp;w=[0-9]+\&amp;h=[0-9]+\&amp;m=pc"" class=""pict"" alt=""プロフィール写真"" />"))
             ' When no photo matches, the notice is shown once per instance because the flag is
@@ -101,7 +101,7 @@ Public Class DLMember
                 If IsInsideFolder(PACfg.PathMemberWork(), Img) Then
                     Dim ImgUrl As String = PACfg.UrlBase() & "img.php?filename=" & Img & "&m=pc"
                     PAUtils.HttpGet_ImgStoreOnce(ImgUrl, ic, PACfg.PathMemberWork() & Img, member_name & "さんのプロフィール写真" & Img, form)
-                    friend_id_list.Add(Img)
+                    friend_file_list.Add(Img)
                 End If
             End If
 
@@ -113,7 +113,7 @@ Public Class DLMember
             ' Every 30th member (i = 29, 59, ...) flushes an index page and asks whether to go on;
             ' declining leaves an already emptied list.
             If i Mod 30 = 29 Then
-                SaveUrlDLList(PACfg.PathMemberWork(), url_dllist_start_id, url_dllist_last_id, friend_id_list)
+                SaveUrlDLList(PACfg.PathMemberWork(), url_dllist_start_id, url_dllist_last_id, friend_file_list)
                 If i < setting.FriendIdList.Count - 1 Then
                     If Not NSUtils.MsgConfirm("連続して30人のプロフィールを保存しました。さらに続けますか？") Then
                         Exit For
@@ -122,8 +122,8 @@ Public Class DLMember
             End If
         Next
         ' Writes the index for the remaining members when the last batch was shorter than 30.
-        If friend_id_list.Count <> 0 Then
-            SaveUrlDLList(PACfg.PathMemberWork(), url_dllist_start_id, url_dllist_last_id, friend_id_list)
+        If friend_file_list.Count <> 0 Then
+            SaveUrlDLList(PACfg.PathMemberWork(), url_dllist_start_id, url_dllist_last_id, friend_file_list)
         End If
     End Sub
     ''' <summary>
