@@ -272,15 +272,4 @@ Public Class DLCommu
         t_url_list.Clear()
     End Sub
 
-    ''' <summary>
-    ''' True when baseDir &amp; name resolves to baseDir itself or a path inside it, compared
-    ''' case-insensitively; a name such as "..\x" fails. Trailing separators are trimmed, so the
-    ''' root compares the same with or without one.
-    ''' </summary>
-    Private Shared Function IsUnderDir(ByVal baseDir As String, ByVal name As String) As Boolean
-        Dim root As String = System.IO.Path.GetFullPath(If(String.IsNullOrEmpty(baseDir), ".", baseDir)).TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
-        Dim combined As String = baseDir & name
-        Dim full As String = System.IO.Path.GetFullPath(If(combined = "", ".", combined)).TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
-        Return full.Equals(root, StringComparison.OrdinalIgnoreCase) OrElse full.StartsWith(root & System.IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase)
-    End Function
 End Class

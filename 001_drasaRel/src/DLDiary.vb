@@ -190,14 +190,4 @@ Public Class DLDiary
         Next
     End Sub
 
-    ''' <summary>
-    ''' Same containment check as in DLCommu, applied to the diary work directory.
-    ''' </summary>
-    Private Shared Function IsUnderDir(ByVal baseDir As String, ByVal name As String) As Boolean
-        Dim root As String = System.IO.Path.GetFullPath(If(String.IsNullOrEmpty(baseDir), ".", baseDir)).TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
-        Dim combined As String = baseDir & name
-        Dim full As String = System.IO.Path.GetFullPath(If(combined = "", ".", combined)).TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
-        Return full.Equals(root, StringComparison.OrdinalIgnoreCase) OrElse full.StartsWith(root & System.IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase)
-    End Function
-
 End Class

@@ -146,17 +146,5 @@ Public Class DLMember
 
         file_list.Clear()
     End Sub
-    ''' <summary>
-    ''' The trailing separator on root stops a sibling such as "work2" from passing as inside
-    ''' "work". The comparison ignores case.
-    ''' </summary>
-    Private Shared Function IsInsideFolder(base As String, name As String) As Boolean
-        Dim root As String = IO.Path.GetFullPath(If(String.IsNullOrEmpty(base), ".", base))
-        If Not root.EndsWith(IO.Path.DirectorySeparatorChar.ToString()) Then
-            root = root & IO.Path.DirectorySeparatorChar
-        End If
-        Dim target As String = IO.Path.GetFullPath(base & name)
-        Return target.StartsWith(root, StringComparison.OrdinalIgnoreCase)
-    End Function
 
 End Class

@@ -185,18 +185,6 @@ Public Class DLMsg
 
     End Sub
     ''' <summary>
-    ''' Same containment rule as in DLMember: a trailing separator on root, and a case-insensitive
-    ''' prefix match.
-    ''' </summary>
-    Private Shared Function IsInsideFolder(base As String, name As String) As Boolean
-        Dim root As String = IO.Path.GetFullPath(If(String.IsNullOrEmpty(base), ".", base))
-        If Not root.EndsWith(IO.Path.DirectorySeparatorChar.ToString()) Then
-            root = root & IO.Path.DirectorySeparatorChar
-        End If
-        Dim target As String = IO.Path.GetFullPath(base & name)
-        Return target.StartsWith(root, StringComparison.OrdinalIgnoreCase)
-    End Function
-    ''' <summary>
     ''' Selects the combo entries whose text equals the given year and month; entries that match
     ''' nothing leave the selection unchanged.
     ''' </summary>

@@ -363,6 +363,30 @@ Public Class PAUtils
         End If
     End Function
 
+    ''' <summary>
+    ''' The trailing separator on root stops a sibling such as "work2" from passing as inside
+    ''' "work". The comparison ignores case.
+    ''' </summary>
+    Friend Shared Function IsInsideFolder(base As String, name As String) As Boolean
+        Dim root As String = IO.Path.GetFullPath(If(String.IsNullOrEmpty(base), ".", base))
+        If Not root.EndsWith(IO.Path.DirectorySeparatorChar.ToString()) Then
+            root = root & IO.Path.DirectorySeparatorChar
+        End If
+        Dim target As String = IO.Path.GetFullPath(base & name)
+        Return target.StartsWith(root, StringComparison.OrdinalIgnoreCase)
+    End Function
+    ''' <summary>
+    ''' True when baseDir &amp; name resolves to baseDir itself or a path inside it, compared
+    ''' case-insensitively; a name such as "..\x" fails. Trailing separators are trimmed, so the
+    ''' root compares the same with or without one.
+    ''' </summary>
+    Friend Shared Function IsUnderDir(ByVal baseDir As String, ByVal name As String) As Boolean
+        Dim root As String = System.IO.Path.GetFullPath(If(String.IsNullOrEmpty(baseDir), ".", baseDir)).TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
+        Dim combined As String = baseDir & name
+        Dim full As String = System.IO.Path.GetFullPath(If(combined = "", ".", combined)).TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
+        Return full.Equals(root, StringComparison.OrdinalIgnoreCase) OrElse full.StartsWith(root & System.IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase)
+    End Function
+
     Public Shared Sub WriteErrorLog(ByVal text As String)
         WriteAddTextPA(PATH_Log, "[ERROR] " & DateTime.Now.ToString & " " & text & vbCr)
     End Sub
